@@ -1,0 +1,50 @@
+Partial Class AccountingLinkMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TextBox1 As TextBox
+    Friend WithEvents btn_filter As Button
+    Friend WithEvents Button5 As Button
+    Friend WithEvents btn_todaysLogs As Button
+    Friend WithEvents btn_printLogs As Button
+    Friend WithEvents PageSetupDialog1 As PageSetupDialog
+    Friend WithEvents btn_printPreview As Button
+    Friend WithEvents Panel1 As Panel
+    Friend WithEvents Label23 As Label
+    Friend WithEvents Label46 As Label
+    Friend WithEvents Label24 As Label
+    Friend WithEvents Label45 As Label
+    Friend WithEvents lbl_talrevo_version As Label
+    Friend WithEvents DataGridViewCheckBoxColumn1 As DataGridViewCheckBoxColumn
+    Friend WithEvents DataGridViewCheckBoxColumn2 As DataGridViewCheckBoxColumn
+    Friend WithEvents cb_load_dependents As CheckBox
+    Friend WithEvents cb_allow_2011 As CheckBox
+    Friend WithEvents PictureBox4 As PictureBox
+    Friend WithEvents lbl_estimatedTime As Label
+    Friend WithEvents lbl_totalTime As Label
+    Friend WithEvents cb_dosimPROMatch As CheckBox
+    Friend WithEvents btn_keyboardShortcuts As Button
+    Friend WithEvents lbl_test_main As Label
+    Friend WithEvents lbl_test_viewdata As Label
+    Friend WithEvents lbl_test_history As Label
+    Friend WithEvents lbl_test_setup As Label
+    Friend WithEvents cb_departmentTracking As CheckBox
+    Friend WithEvents cb_businessGroupTracking As CheckBox
+    Friend WithEvents btn_viewDataOptions As Button
+    Friend WithEvents hold_qb_ticket As TextBox
+    Friend WithEvents btn_qb_items As Button
+    Friend WithEvents cb_companyGroups As CheckBox
+    Friend WithEvents GroupBox2 As GroupBox
+    Friend WithEvents rb_qb_multiMode As RadioButton
+    Friend WithEvents rb_qb_singleMode As RadioButton
+    Friend WithEvents Label32 As Label
+    Friend WithEvents Label31 As Label
+    Friend WithEvents txt_accounts_payable As TextBox
+    Friend WithEvents txt_accounts_receivable As TextBox
+    Friend WithEvents cb_accounts_payable As CheckBox
+    Friend WithEvents cb_accounts_receivable As CheckBox
+    Friend WithEvents PictureBox5 As PictureBox
+    Friend WithEvents txt_purchase As TextBox
+    Friend WithEvents txt_sales As TextBox
+    Friend WithEvents lbl_purchase_item As Label
+    Friend WithEvents lbl_sales_item As Label
+End Class
