@@ -55,7 +55,7 @@ namespace AccountingLinkCommon
                 methodName = "VersionRetrieve";
                 VersionResult ret = new VersionResult();
                 V11 = true;
-                var result = Conversions.ToString(this.getsimPROResponse(webaddress, V11, Username, Password, "", null, Conversions.ToString(false), null, Conversions.ToBoolean(methodName), false, Conversions.ToString(false), Conversions.ToString(false), Conversions.ToString(true), Conversions.ToString(false)));
+                var result = Conversions.ToString(this.getsimPROResponse(webaddress, V11, Username, Password, "", null, methodName, null, false, false, Conversions.ToString(false), Conversions.ToString(false), Conversions.ToString(true), Conversions.ToString(false)));
                 if (Operators.CompareString(result, "", false) != 0)
                 {
                         JObject json = JObject.Parse(result);
@@ -85,7 +85,7 @@ namespace AccountingLinkCommon
                     writer.WriteEndElement();    // Request Version
                     writer.WriteEndElement();    // Details
                     writer.Close();
-                    result = Conversions.ToString(this.getsimPROResponse(webaddress, V11, Username, Password, "", data, "", null, false, false, "", "", "", ""));
+                    result = Conversions.ToString(this.getsimPROResponse(webaddress, false, Username, Password, "", data, "", null, false, false, "", "", "", ""));
                     result = result.Substring(result.IndexOf("<"));
                     var doc = new XmlDocument();
                     doc.LoadXml(result);
@@ -140,7 +140,7 @@ namespace AccountingLinkCommon
             catch (Exception ex)
             {
                 var error = ex;
-                c["Error"] = "Unable to Determine talreVo Verion (please contact support as this may prevent the link from working correctly).  Assuming verion 10.10.3: " + error.Message;
+                c["Errors"] = "Unable to Determine talreVo Verion (please contact support as this may prevent the link from working correctly).  Assuming verion 10.10.3: " + error.Message;
                 c["gen"] = "10";
                 c["major"] = "10";
                 c["minor"] = "3";
@@ -225,7 +225,6 @@ namespace AccountingLinkCommon
                         jsonWriter.WriteEndObject();
                     }
                     jsonWriter.WriteEndObject();
-                    jsonWriter.WriteEnd();
                     string json = stringWriter.GetStringBuilder().ToString();
                     stringWriter.Close();
                     jsonWriter.Flush();
@@ -264,7 +263,7 @@ namespace AccountingLinkCommon
                 if (isProxy)
                 {
                     WebProxy myProxy;
-                    if (Operators.CompareString(proxyHost, "", false) != 0)
+                    if (Operators.CompareString(proxyPort, "", false) != 0)
                         myProxy = new WebProxy(proxyHost, Conversions.ToInteger(proxyPort));
                     else
                     {
