@@ -330,6 +330,150 @@ Partial Public Class AccountingLinkMain
 
     End Function
 
+    Function doClientImportIntosimPRO(ByVal thisClient As AccRecResult, ByVal v11WebAddress As String, ByRef totalClientsExported As Integer)
+        Return doContactImportIntoTalreVo("Client", "AccRecContact", "CLI", thisClient.AccRecContactName, thisClient, v11WebAddress, totalClientsExported)
+    End Function
+
+    Function doSupplierImportIntosimPRO(ByVal thisSupplier As AccPayResult, ByVal v11WebAddress As String, ByRef totalSuppliersExported As Integer)
+        Return doContactImportIntoTalreVo("Supplier", "AccPayContact", "SUP", thisSupplier.AccPayContactName, thisSupplier, v11WebAddress, totalSuppliersExported)
+    End Function
+
+    ''' <summary>
+    ''' Inserts one QuickBooks client or supplier into talreVo as the employee import does: the
+    ''' record's fields go out as the kind's insert (JSON for version 11, XML before), and the new
+    ''' ID comes back with idPrefix, or "" when the insert failed.
+    ''' </summary>
+    Private Function doContactImportIntoTalreVo(ByVal kind As String, ByVal v11Prefix As String, ByVal idPrefix As String, ByVal contactName As String, ByVal thisRecord As Object, ByVal v11WebAddress As String, ByRef totalExported As Integer) As String
+        Dim responseInfo As String = ""
+        Dim failure As String = ""
+        ' The fields of the record, without its talreVo ID, its raw json and what XML leaves out.
+        Dim fields As New List(Of PropertyInfo)
+        For Each prop As PropertyInfo In thisRecord.GetType.GetProperties()
+            If Not prop.Name.EndsWith("ContactID") And prop.Name <> "json" And Not Attribute.IsDefined(prop, GetType(Serialization.XmlIgnoreAttribute)) Then fields.Add(prop)
+        Next
+
+        If V11 = True Then
+            Dim outputStream As New StringWriter()
+            Dim writer As JsonWriter = New JsonTextWriter(outputStream)
+            writer.WriteStartObject()
+            writer.WritePropertyName("method")
+            writer.WriteValue(v11Prefix & "Insert")
+            writer.WritePropertyName("params")
+            writer.WriteStartObject()
+            writer.WritePropertyName("CompanyID")
+            writer.WriteValue(CInt(company_ID))
+            writer.WritePropertyName(v11Prefix & "Details")
+            writer.WriteStartObject()
+            For Each prop As PropertyInfo In fields
+                writer.WritePropertyName(prop.Name)
+                writer.WriteValue(prop.GetValue(thisRecord, Nothing))
+            Next
+            writer.WritePropertyName("Export")
+            writer.WriteValue("1")
+            writer.WriteEndObject()
+            writer.WriteEndObject()
+            writer.WriteEnd()
+            Dim json As String = outputStream.GetStringBuilder().ToString()
+            If debug = True Then common.write_debug("[doContactImportIntoTalreVo] :: json Request: " & json)
+
+            Dim request As WebRequest = WebRequest.Create(v11WebAddress)
+            request.Credentials = New NetworkCredential(txt_talrevo_username.Text, txt_talrevo_password.Text)
+            request.Method = "POST"
+            request.ContentType = "application/json"
+            request.Timeout = 110000
+            If cb_proxy.Checked = True Then
+                Dim proxobj As WebProxy
+                If txt_proxyport.Text <> "" Then
+                    proxobj = New WebProxy(txt_proxy.Text, CInt(txt_proxyport.Text))
+                Else
+                    proxobj = New WebProxy(txt_proxy.Text, True)
+                End If
+                If txt_proxyUN.Text <> "" And txt_proxyPass.Text <> "" Then
+                    proxobj.Credentials = New NetworkCredential(txt_proxyUN.Text, txt_proxyPass.Text)
+                End If
+                request.Proxy = proxobj
+            End If
+            Dim encoding As Byte() = System.Text.Encoding.UTF8.GetBytes(json)
+            request.ContentLength = encoding.Length
+            Dim requestStream As Stream = request.GetRequestStream()
+            requestStream.Write(encoding, 0, encoding.Length)
+            requestStream.Close()
+            Dim responseFromServer As String = New StreamReader(request.GetResponse().GetResponseStream(), System.Text.Encoding.UTF8).ReadToEnd()
+            If debug = True Then common.write_debug("[doContactImportIntoTalreVo] :: json Response: " & responseFromServer)
+
+            If responseFromServer = "" Then
+                txttoadd = "Error getting response from talreVo: No Response Returned"
+                common.writeLogToTalreVo("", "Error", txttoadd, 0, "")
+                failure = " " & txttoadd
+            ElseIf common.parseError(responseFromServer) Then
+                failure = " " & txttoadd
+            Else
+                responseInfo = idPrefix & JObject.Parse(responseFromServer)("result").ToString
+            End If
+        Else
+            Dim myCallback As Net.Security.RemoteCertificateValidationCallback = AddressOf ValidateCertificate
+            ServicePointManager.ServerCertificateValidationCallback = myCallback
+
+            Dim stream1 As MemoryStream = New MemoryStream()
+            Dim requestWriter As XmlWriter = XmlWriter.Create(stream1)
+            requestWriter.WriteStartElement("Tasks")
+            requestWriter.WriteStartElement("Login")
+            requestWriter.WriteElementString("User", talreVoConnectionInfo.username)
+            requestWriter.WriteElementString("Pass", talreVoConnectionInfo.password)
+            If talreVoConnectionInfo.talreVoType = "L" Or talreVoConnectionInfo.talreVoType = "S" Then
+                requestWriter.WriteElementString("CompanyID", simprolite_ID)
+            End If
+            requestWriter.WriteEndElement()
+            requestWriter.WriteStartElement("Insert" & kind)
+            If talreVoConnectionInfo.talreVoType = "E" Then
+                requestWriter.WriteElementString("CompanyID", Me.company_ID)
+            End If
+            ' Version 10 takes the element names that the record's XmlElement attributes give.
+            For Each prop As PropertyInfo In fields
+                Dim element As Serialization.XmlElementAttribute = Attribute.GetCustomAttribute(prop, GetType(Serialization.XmlElementAttribute))
+                requestWriter.WriteElementString(If(element Is Nothing, prop.Name, element.ElementName), CStr(prop.GetValue(thisRecord, Nothing)))
+            Next
+            requestWriter.WriteEndElement()
+            requestWriter.WriteEndElement()
+            requestWriter.Close()
+
+            Dim responseFromServer As String = common.getsimPROResponse(stream1, False, "", "", Nothing, True, False, False)
+            If debug = True Then common.write_debug("[doContactImportIntoTalreVo] :: V10 Response: " & responseFromServer)
+            responseFromServer = responseFromServer.Substring(responseFromServer.IndexOf("<"))
+            responseFromServer = common.decodeXML(responseFromServer, True)
+            responseFromServer = Replace(responseFromServer, " & ", " &amp; ", , , CompareMethod.Binary)
+
+            Dim doc As XmlDocument = New XmlDocument()
+            doc.LoadXml(responseFromServer)
+            Dim list As XmlNodeList = doc.GetElementsByTagName("Errors")
+            If list.Count > 0 Then
+                failure = " "
+                For Each errorNode As XmlNode In list.Item(0).SelectNodes("//Error")
+                    If Not errorNode.SelectSingleNode("./Message") Is Nothing Then failure = " " & errorNode.SelectSingleNode("./Message").InnerText
+                Next
+                lbl_import_status.Text = "ERROR: Import of " & kind & " " & contactName & " Not Successful"
+                Application.DoEvents()
+            Else
+                For Each statusNode As XmlNode In doc.GetElementsByTagName("Insert" & kind).Item(0).SelectNodes("//Status")
+                    If Not statusNode.SelectSingleNode("./ID") Is Nothing Then responseInfo = idPrefix & statusNode.SelectSingleNode("./ID").InnerText
+                Next
+            End If
+        End If
+
+        Dim this_text As String
+        If failure = "" Then
+            totalExported += 1
+            this_text = kind & ": " & contactName & " - Successful. "
+            common.writeLogToTalreVo(contactName, "Initial Import", this_text, 1, "")
+        Else
+            this_text = "ERROR: " & kind & ": " & contactName & " - Not Successful." & failure
+            common.writeLogToTalreVo(contactName, "Initial Import", this_text, 3, "")
+            common.write_importlog(this_text)
+        End If
+        initial_import_progress.AppendText(this_text & vbNewLine)
+        Return responseInfo
+    End Function
+
     Function addNewClientCardID(ByRef thisRecord As MYOBCustomer, ByVal thisID As String, Optional ByVal noOutput As Boolean = False) As NewCardInfo
 
         Dim newCard As New NewCardInfo

@@ -385,6 +385,27 @@ Partial Public Class AccountingLinkMain
         End If
     End Sub
 
+    ''' <summary>
+    ''' The initial import's elapsed-time ticker: the worker waits until the import cancels it, while
+    ''' thisTimer shows thisStopwatch in lbl_totalTime; both stop and reset when the worker completes.
+    ''' </summary>
+    Private Sub totalTimeUpdateBGWorker_DoWork(sender As Object, e As DoWorkEventArgs)
+        Do Until DirectCast(sender, BackgroundWorker).CancellationPending
+            Threading.Thread.Sleep(100)
+        Loop
+        e.Cancel = True
+    End Sub
+
+    Private Sub totalTimeUpdateBGWorker_Completed(sender As Object, e As RunWorkerCompletedEventArgs)
+        thisTimer.Stop()
+        thisStopwatch.Stop()
+        thisStopwatch.Reset()
+    End Sub
+
+    Private Sub thisTimer_Tick(sender As Object, e As EventArgs)
+        lbl_totalTime.Text = "Time Elapsed: " & thisStopwatch.Elapsed.ToString("hh\:mm\:ss")
+    End Sub
+
     ' Preventing control change
     Private Sub dataTab_Deselecting(sender As Object, e As TabControlCancelEventArgs)
         If lockdown Then

@@ -9,12 +9,24 @@ Partial Public Class AccountingLinkMain
 
 
     Sub post_contractorInv()
+        post_bills("Contractor", lbl_coninv_loaded, lbl_coninv_error, contractorInv_count)
+    End Sub
+
+    Sub post_supplierInv()
+        post_bills("Supplier", lbl_supinv_loaded, lbl_supinv_error, supplierInv_count)
+    End Sub
+
+    ''' <summary>
+    ''' Posts the ticked invoice and credit rows of kind, "Supplier" or "Contractor", into
+    ''' QuickBooks as bills, counting on that kind's labels.
+    ''' </summary>
+    Sub post_bills(kind As String, lbl_loaded As Label, lbl_error As Label, billCount As Integer)
         ' The counter lives in the label text. Later increments convert the text to a number, add
         ' 1 and store the result back, so the text must stay numeric.
-        lbl_coninv_error.Text = 0
-        lbl_coninv_error.BackColor = Color.White
+        lbl_error.Text = 0
+        lbl_error.BackColor = Color.White
         If debug = True Then write_debug("------------------------------")
-        If debug = True Then write_debug("Exporting Contractor Invoices")
+        If debug = True Then write_debug("Exporting " & kind & " Invoices")
         Dim ProgressCount As Integer = 0
         Dim flagme As Boolean = False
 
@@ -83,7 +95,7 @@ Partial Public Class AccountingLinkMain
             Try
                 ' Rows of any other type are passed over entirely. They are not counted, logged or
                 ' flagged.
-                If row.Cells(0).Value = "Contractor Invoice" Or row.Cells(0).Value = "Contractor Credit" Then
+                If row.Cells(0).Value = kind & " Invoice" Or row.Cells(0).Value = kind & " Credit" Then
 
 
                     Dim txtresult As String = ""
@@ -93,17 +105,17 @@ Partial Public Class AccountingLinkMain
                     ' anything being sent to QuickBooks.
                     If chk_skip.Value Then
                         ' ProgressCount counts skipped and exported rows together against
-                        ' contractorInv_count. Rows with neither box ticked are not counted.
+                        ' billCount. Rows with neither box ticked are not counted.
                         ProgressCount = ProgressCount + 1
-                        lbl_coninv_loaded.Text = "Skipping " & ProgressCount.ToString & " of " & contractorInv_count.ToString
-                        writeLogToTalreVo(ContractorInv_ID & " (Contractor Invoice ID: " & receiptno & ")", ScriptCode, "Skipping", 1, "")
+                        lbl_loaded.Text = "Skipping " & ProgressCount.ToString & " of " & billCount.ToString
+                        writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, "Skipping", 1, "")
                         ' DoEvents lets queued UI events run between records, so label updates
                         ' show and a change to stopme can be seen before the next row.
                         System.Windows.Forms.Application.DoEvents()
                         If debug = True Then
                             txttoadd = "Never Export"
                             write_debug(txttoadd)
-                            writeLogToTalreVo(ContractorInv_ID & " (Contractor Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 10, "")
+                            writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 10, "")
                         End If
                         ' In test mode nothing is flagged, even for skipped rows. The Skipping log
                         ' entry above is still written.
@@ -112,7 +124,7 @@ Partial Public Class AccountingLinkMain
                             If debug = True Then
                                 txttoadd = "TEST MODE - RECORD NOT FLAGGED"
                                 write_debug(txttoadd)
-                                writeLogToTalreVo(ContractorInv_ID & " (Contractor Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 10, "")
+                                writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 10, "")
                             End If
                         Else
                             flagme = True
@@ -121,11 +133,11 @@ Partial Public Class AccountingLinkMain
 
                     ElseIf chk_post.Value Then
                         ProgressCount = ProgressCount + 1
-                        lbl_coninv_loaded.Text = "Exporting " & ProgressCount.ToString & " of " & contractorInv_count.ToString
+                        lbl_loaded.Text = "Exporting " & ProgressCount.ToString & " of " & billCount.ToString
                         If debug = True Then
                             txttoadd = "Exporting"
-                            write_debug(txttoadd & " " & ScriptCode & " " & ContractorInv_ID & " (Contractor Invoice ID: " & receiptno & ")")
-                            writeLogToTalreVo(ContractorInv_ID & " (Contractor Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 10, "")
+                            write_debug(txttoadd & " " & ScriptCode & " " & ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")")
+                            writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 10, "")
                         End If
                         System.Windows.Forms.Application.DoEvents()
 
@@ -178,11 +190,11 @@ Partial Public Class AccountingLinkMain
                                 Dim qbError As New QBErrorInfo
                                 qbError = getQBError("BillAddRs", txtresult)
                                 If debug = True Then write_debug("A non exception error Occured Adding " & ScriptCode & ": " & qbError.statusSeverity.ToUpper & " - (" & qbError.statusCode & ")" & qbError.statusMessage)
-                                lbl_supinv_error.Text = lbl_supinv_error.Text + 1
-                                If CDbl(lbl_supinv_error.Text) >= 1 Then
-                                    lbl_supinv_error.BackColor = Color.Red
+                                lbl_error.Text = lbl_error.Text + 1
+                                If CDbl(lbl_error.Text) >= 1 Then
+                                    lbl_error.BackColor = Color.Red
                                 Else
-                                    lbl_supinv_error.BackColor = Color.Silver
+                                    lbl_error.BackColor = Color.Silver
                                 End If
                                 flagme = False
                                 writeLogToTalreVo(ContractorInv_ID, ScriptCode, qbError.statusSeverity.ToUpper & " - (" & qbError.statusCode & ")" & qbError.statusMessage, 3, "")
@@ -211,12 +223,12 @@ Partial Public Class AccountingLinkMain
                     ' used for logging.
                     If flagme = True Then
                         Dim warning_msg As New NameValueCollection
-                        ' The two flag calls take different type labels, "Contractor Invoices" and
-                        ' "ContractorInvoice". Each must stay paired with its version branch.
+                        ' The two flag calls take different type labels, kind & " Invoices" and
+                        ' kind & "Invoice". Each must stay paired with its version branch.
                         If V11 = True Then
-                            warning_msg = Search_Data.v11Flag("Contractor Invoices", ContractorInv_ReceiptID)
+                            warning_msg = Search_Data.v11Flag(kind & " Invoices", ContractorInv_ReceiptID)
                         Else
-                            warning_msg = Search_Data.v10Flag("ContractorInvoice", ContractorInv_ReceiptID, Nothing)
+                            warning_msg = Search_Data.v10Flag(kind & "Invoice", ContractorInv_ReceiptID, Nothing)
                         End If
                         ' In Visual Basic, Nothing compares equal to "", so a reply without a
                         ' Warning key logs nothing.
@@ -224,9 +236,9 @@ Partial Public Class AccountingLinkMain
                             ' A warning on a flagged record is logged at level 6, and any other
                             ' warning at level 7. Neither is counted as an error.
                             If warning_msg("Flagged") = "1" Then
-                                writeLogToTalreVo(ContractorInv_ID & " (Contractor Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), 6, "")
+                                writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), 6, "")
                             Else
-                                writeLogToTalreVo(ContractorInv_ID & " (Contractor Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), 7, "")
+                                writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), 7, "")
                             End If
                             If debug = True Then write_debug(ContractorInv_Name & " " & warning_msg("Warning"))
                         End If
@@ -247,15 +259,15 @@ Partial Public Class AccountingLinkMain
                     ' the two must be kept in step.
                     Dim warning_msg As New NameValueCollection
                     If V11 = True Then
-                        warning_msg = Search_Data.v11Flag("Contractor Invoices", ContractorInv_ReceiptID)
+                        warning_msg = Search_Data.v11Flag(kind & " Invoices", ContractorInv_ReceiptID)
                     Else
-                        warning_msg = Search_Data.v10Flag("ContractorInvoice", ContractorInv_ReceiptID, Nothing)
+                        warning_msg = Search_Data.v10Flag(kind & "Invoice", ContractorInv_ReceiptID, Nothing)
                     End If
                     If warning_msg("Warning") <> "" Then
                         If warning_msg("Flagged") = "1" Then
-                            writeLogToTalreVo(ContractorInv_ID & " (Contractor Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), 6, "")
+                            writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), 6, "")
                         Else
-                            writeLogToTalreVo(ContractorInv_ID & " (Contractor Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), 7, "")
+                            writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), 7, "")
                         End If
                         If debug = True Then write_debug(ContractorInv_Name & " " & warning_msg("Warning"))
                     End If
@@ -665,19 +677,19 @@ Partial Public Class AccountingLinkMain
                     ' receipt number. Detail, when present, follows after a single space.
                     If detail_msg = "" Then
                         txttoadd = "Error Posting: " & OEString
-                        writeLogToTalreVo(ContractorInv_ID & " (Contractor Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 3, "")
+                        writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 3, "")
                     Else
                         txttoadd = "Error Posting: " & OEString & " " & detail_msg
-                        writeLogToTalreVo(ContractorInv_ID & " (Contractor Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 3, "")
+                        writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 3, "")
                     End If
 
                     ' Every ODBC error that is not one of the two warnings increases the
                     ' contractor error counter and turns it red.
-                    lbl_coninv_error.Text = lbl_coninv_error.Text + 1
-                    If CDbl(lbl_coninv_error.Text) >= 1 Then
-                        lbl_coninv_error.BackColor = Color.Red
+                    lbl_error.Text = lbl_error.Text + 1
+                    If CDbl(lbl_error.Text) >= 1 Then
+                        lbl_error.BackColor = Color.Red
                     Else
-                        lbl_coninv_error.BackColor = Color.White
+                        lbl_error.BackColor = Color.White
                     End If
                     If debug = True Then write_debug("SQL Connection #2 Closed")
 
@@ -689,16 +701,16 @@ Partial Public Class AccountingLinkMain
                 txttoadd = "Error Posting: " & s_e.Message
                 writeLogToTalreVo(ContractorInv_ID, ScriptCode, txttoadd, 3, "")
 
-                lbl_coninv_error.Text = lbl_coninv_error.Text + 1
-                If CDbl(lbl_coninv_error.Text) >= 1 Then
-                    lbl_coninv_error.BackColor = Color.Red
+                lbl_error.Text = lbl_error.Text + 1
+                If CDbl(lbl_error.Text) >= 1 Then
+                    lbl_error.BackColor = Color.Red
                 Else
-                    lbl_coninv_error.BackColor = Color.White
+                    lbl_error.BackColor = Color.White
                 End If
             End Try
         Next
         ' Written once after the loop, whether the run finished or was stopped.
-        writeLogToTalreVo("", "Info", "Finished sending Contractor Invoices and Credits at " & Now.ToString, 9, "")
+        writeLogToTalreVo("", "Info", "Finished sending " & kind & " Invoices and Credits at " & Now.ToString, 9, "")
     End Sub
 
 

@@ -14,17 +14,17 @@ Partial Public Class AccountingLinkMain
 #Region "Key Variables"
     Dim common As New Common
     Private WithEvents MYOBTest_worker As ComponentModel.BackgroundWorker
-    Dim V11 As Boolean = False
+    Public V11 As Boolean = False
     ''' <summary>
     ''' Matches every character that is not a digit 0-9.
     ''' </summary>
     Dim RegexObj As New Regex("[^0-9]")
     Dim doClose As Boolean = False
-    Dim LargeRevision As String = splashscreen.LargeRevision
-    Dim SmallRevision As String = splashscreen.SmallRevision
+    Public LargeRevision As String = splashscreen.LargeRevision
+    Public SmallRevision As String = splashscreen.SmallRevision
     Dim LargeRevision_toupgrade As String = ""
     Dim SmallRevision_toupgrade As String = ""
-    Dim accountingLinkType As String = "QuickBooks"
+    Public accountingLinkType As String = "QuickBooks"
     Dim QBProductName As String = ""
     Dim MajorVersion As String = ""
     Dim MinorVersion As String = ""
@@ -36,25 +36,25 @@ Partial Public Class AccountingLinkMain
     ''' New String(0) {} holds one Nothing element, not zero elements, so Length is 1 until the
     ''' array is replaced. The same applies to the other arrays declared this way.
     ''' </summary>
-    Dim QBTerms_datedriven() As String = New String(0) {}
-    Dim QBTerms_standard() As String = New String(0) {}
+    Public QBTerms_datedriven() As String = New String(0) {}
+    Public QBTerms_standard() As String = New String(0) {}
     Dim url_wiki_manual As String = "http://help.talrevo.co/?p=56"
     Dim url_wiki_setup As String = "http://help.talrevo.co/?p=56#setup"
     Dim lockdown As Boolean = False
-    Dim debug As Boolean = False
-    Dim stopme As Boolean = False
+    Public debug As Boolean = False
+    Public stopme As Boolean = False
 
     Dim selectedCompany As String = ""
     Dim filtered As Boolean = False
 
 #End Region
-    Dim settingsFileName As String = "qbSettings.ini"
+    Public settingsFileName As String = "qbSettings.ini"
     Dim PrintFont As Font = New System.Drawing.Font("Arial", 10)
 
 
-    Dim talreVoVersion As talreVoVersionInfo = New talreVoVersionInfo
+    Public talreVoVersion As talreVoVersionInfo = New talreVoVersionInfo
 
-    Dim v11TranslateCommands As Collections.Specialized.NameValueCollection = New Collections.Specialized.NameValueCollection()
+    Public v11TranslateCommands As Collections.Specialized.NameValueCollection = New Collections.Specialized.NameValueCollection()
 
 #Region "Sync Variables"
     Dim exportClientLines() As String = New String(0) {}
@@ -66,17 +66,17 @@ Partial Public Class AccountingLinkMain
     Dim exportEmployeetLines() As String = New String(0) {}
     Dim exportEmployeetLines2() As String = New String(0) {}
 
-    Dim clientIDs As ArrayList = New ArrayList
-    Dim supplierIDs As ArrayList = New ArrayList
-    Dim contractorIDs As ArrayList = New ArrayList
-    Dim employeeIDs As ArrayList = New ArrayList
-    Dim invoiceIDs As ArrayList = New ArrayList
+    Public clientIDs As ArrayList = New ArrayList
+    Public supplierIDs As ArrayList = New ArrayList
+    Public contractorIDs As ArrayList = New ArrayList
+    Public employeeIDs As ArrayList = New ArrayList
+    Public invoiceIDs As ArrayList = New ArrayList
 
     Dim postclientIDs As ArrayList = New ArrayList
     Dim postsupplierIDs As ArrayList = New ArrayList
     Dim postcontractorIDs As ArrayList = New ArrayList
     Dim postemployeeIDs As ArrayList = New ArrayList
-    Dim postinvoiceIDs As ArrayList = New ArrayList
+    Public postinvoiceIDs As ArrayList = New ArrayList
 #End Region
 
 
@@ -94,9 +94,9 @@ Partial Public Class AccountingLinkMain
     ''' <summary>
     ''' VB array bounds are inclusive, so these hold 101 entries, indexes 0 to 100.
     ''' </summary>
-    Dim company_ID_Array(100) As String
-    Dim company_Name(100) As String
-    Dim simprolite_ID As String = ""
+    Public company_ID_Array(100) As String
+    Public company_Name(100) As String
+    Public simprolite_ID As String = ""
     '* Determine the Program Files directory
     Dim program_files As String = My.Computer.FileSystem.SpecialDirectories.ProgramFiles
 
@@ -110,47 +110,47 @@ Partial Public Class AccountingLinkMain
     Dim flag_job As Boolean = True
     Dim flag_sup As Boolean = True
     Dim flag_coninv As Boolean = True
-    Dim talrevo_changed As Boolean = True
+    Public talrevo_changed As Boolean = True
 
 
-    Dim txttoadd As String = ""
-    Dim tab As String = "     "
+    Public txttoadd As String = ""
+    Public tab As String = "     "
 
     Dim display_payment_count As Integer = 0
     Dim inv_journal_track As String = ""
 
-    Dim xmlRequests As Dictionary(Of String, String) = New Dictionary(Of String, String)
+    Public xmlRequests As Dictionary(Of String, String) = New Dictionary(Of String, String)
 
-    Dim xml_client As String = ""
-    Dim xml_supplier As String = ""
-    Dim xml_employee As String = ""
-    Dim xml_contractor As String = ""
-    Dim xml_invoices As String = ""
-    Dim xml_payments As String = ""
-    Dim xml_supinv As String = ""
-    Dim xml_coninv As String = ""
-    Dim xml_jobs As String = ""
-    Dim xml_journal As String = ""
+    Public xml_client As String = ""
+    Public xml_supplier As String = ""
+    Public xml_employee As String = ""
+    Public xml_contractor As String = ""
+    Public xml_invoices As String = ""
+    Public xml_payments As String = ""
+    Public xml_supinv As String = ""
+    Public xml_coninv As String = ""
+    Public xml_jobs As String = ""
+    Public xml_journal As String = ""
 
-    Dim xml_client_count As Integer = 0
-    Dim xml_supplier_count As Integer = 0
-    Dim xml_employee_count As Integer = 0
-    Dim xml_jobs_count As Integer = 0
-    Dim xml_contractor_count As Integer = 0
-    Dim xml_invoices_count As Integer = 0
-    Dim xml_payments_count As Integer = 0
-    Dim xml_supinv_count As Integer = 0
-    Dim xml_coninv_count As Integer = 0
-    Dim xml_journal_count As Integer = 0
-    Dim invoice_lines_count As Integer = 0
+    Public xml_client_count As Integer = 0
+    Public xml_supplier_count As Integer = 0
+    Public xml_employee_count As Integer = 0
+    Public xml_jobs_count As Integer = 0
+    Public xml_contractor_count As Integer = 0
+    Public xml_invoices_count As Integer = 0
+    Public xml_payments_count As Integer = 0
+    Public xml_supinv_count As Integer = 0
+    Public xml_coninv_count As Integer = 0
+    Public xml_journal_count As Integer = 0
+    Public invoice_lines_count As Integer = 0
     Dim all_missing_invoices As String() = New String(0) {}
     Dim all_missing_clients As String() = New String(0) {}
-    Dim parser As New FileIniDataParser()
+    Public parser As New FileIniDataParser()
     Dim appDataPath As String = ""
-    Dim settingsPath As String = ""
+    Public settingsPath As String = ""
 
-    Dim isMultiHost As Boolean = False
-    Dim hostKeys As ArrayList = New ArrayList
+    Public isMultiHost As Boolean = False
+    Public hostKeys As ArrayList = New ArrayList
     Dim tempSelectedCompany As String = ""
 
     Dim QBTerms As List(Of QBXMLTerms) = New List(Of QBXMLTerms)

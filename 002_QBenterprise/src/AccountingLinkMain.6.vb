@@ -19,8 +19,6 @@ Imports Newtonsoft.Json.Linq
 Partial Public Class AccountingLinkMain
     Inherits System.Windows.Forms.Form
 
-    Public Const EM_SETPASSWORDCHAR As Integer = 204
-
     Public Function loadRegistrySettings()
         Try
             regKey = Registry.CurrentUser.OpenSubKey("Software\TalreVo_QB_AL", False)
@@ -400,9 +398,6 @@ Partial Public Class AccountingLinkMain
         Return ""
     End Function
 
-    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Integer
-    Private Declare Function GetWindow Lib "user32" (ByVal hwnd As Integer, ByVal wCmd As Integer) As Integer
-    Public Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Integer) As Integer
 
     Public Sub setPassword()
         SendMessage(GetWindow(windowHandle, 5), EM_SETPASSWORDCHAR, asteriskKeyCode, 0)

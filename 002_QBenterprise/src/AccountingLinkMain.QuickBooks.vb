@@ -512,4 +512,99 @@ ExitHere:
     End Sub
 #End Region
 
+
+#Region "  Client Payments "
+    ''' <summary>
+    ''' Adds ticked payment rows to QuickBooks, each applied to its invoices there, the way
+    ''' post_invoices adds invoices. A payment found already in QuickBooks is not sent again. Each
+    ''' new payment is tagged with its talreVo number so that getQBPayment finds it next time.
+    ''' </summary>
+    Public Sub multi_post_payments()
+        lbl_invpay_error.Text = 0
+        lbl_invpay_error.BackColor = Color.White
+        If debug = True Then common.write_debug("------------------------------")
+        If debug = True Then common.write_debug("Exporting Payments")
+
+        Dim current_row As Integer = 0
+        For Each row As DataGridViewRow In dgv_view_data.Rows
+            If stopme = True Then Exit For
+            If row.Cells(0).Value <> "Payment" Then Continue For
+            Dim export_cell As dgvcbcell = DirectCast(row.Cells(2), dgvcbcell)
+            Dim skip_cell As dgvcbcell = DirectCast(row.Cells(3), dgvcbcell)
+            Dim RecordDataArray As Specialized.NameValueCollection = DirectCast(row.Cells(5).Value, Specialized.NameValueCollection)
+            Dim RecordNumber As String = RecordDataArray.Item("RecordNumber")
+            Dim DisplayName As String = RecordDataArray.Item("Name")
+            Dim flagme As Boolean = False
+            Try
+                If skip_cell.Value Then
+                    current_row = current_row + 1
+                    lbl_invpay_loaded.Text = "Skipping " & current_row.ToString & " of " & payment_count.ToString
+                    common.writeLogToTalreVo(RecordNumber, "Payment", "Skipping", 1, "")
+                    Application.DoEvents()
+                    flagme = Not cb_testmode.Checked
+                ElseIf export_cell.Value Then
+                    current_row = current_row + 1
+                    lbl_invpay_loaded.Text = "Exporting " & current_row.ToString & " of " & payment_count.ToString
+                    If debug = True Then common.write_debug("Exporting Payment#  " & RecordNumber)
+                    Application.DoEvents()
+                    Dim payment As QBXMLPayment = DirectCast(row.Cells(7).Value, QBXMLPayment)
+                    Dim paymentData As PaymentResult = DirectCast(row.Cells(8).Value, PaymentResult)
+                    payment.TotalAmount = RecordDataArray.Item("PaymentTotal")
+                    ' Each applied invoice holds "nai" and its number until its TxnID in QuickBooks
+                    ' is looked up here.
+                    For i As Integer = 0 To payment.AppliedToTxnAdd.Count - 1
+                        payment.AppliedToTxnAdd(i).TxnID = DirectCast(getQBInvoice(paymentData.Invoices(i).InvoiceNo, True), QBRecordInfo).ListID
+                    Next
+                    Dim payment_data As QBRecordInfo = DirectCast(getQBPayment(RecordNumber, paymentData.AccRecContactName, payment.TxnDate), QBRecordInfo)
+                    If payment_data.Exists = False Then
+                        Dim XML_Reply As String = getQBReply(common.generateQBXML(Of QBXMLPayment)(payment, "ReceivePaymentAdd"), False)
+                        If XML_Reply.Contains("statusCode=""0""") = True Then
+                            common.writeLogToTalreVo(RecordNumber, "Payment", "Successfully Posted into QuickBooks", 1, "")
+                            Dim replyDoc As New Xml.XmlDocument
+                            replyDoc.LoadXml(XML_Reply)
+                            Dim dataExtension As New QBDataExtension
+                            dataExtension.OwnerID = QBPaymentDataExtensionGUID
+                            dataExtension.TxnID = replyDoc.SelectSingleNode("//ReceivePaymentRet/TxnID").InnerText
+                            dataExtension.DataExtValue = RecordNumber
+                            addQBPaymentDataExtension(dataExtension)
+                            If cb_testmode.Checked = True Then
+                                If debug = True Then common.write_debug("TEST MODE - RECORD NOT FLAGGED")
+                            Else
+                                flagme = True
+                            End If
+                        Else
+                            Dim ret As QBErrorInfo = getQBError("ReceivePaymentAddRs", XML_Reply)
+                            If debug = True Then common.write_debug("A non exception error Occured Adding Payment: " & ret.statusSeverity.ToUpper & " - (" & ret.statusCode & ")" & ret.statusMessage)
+                            lbl_invpay_error.Text = lbl_invpay_error.Text + 1
+                            lbl_invpay_error.BackColor = Color.Red
+                            common.writeLogToTalreVo(RecordNumber, "Payment", ret.statusSeverity.ToUpper & " - (" & ret.statusCode & ")" & ret.statusMessage, 3, "")
+                        End If
+                    Else
+                        txttoadd = "[Duplicate Record found in QuickBooks]"
+                        common.writeLogToTalreVo(RecordNumber, "Payment", txttoadd, 2, "")
+                        flagme = cb_flagondup.Checked And Not cb_testmode.Checked
+                    End If
+                End If
+                If flagme = True Then
+                    Dim divider_data As Specialized.NameValueCollection
+                    If V11 = True Then
+                        divider_data = Search_Data.v11Flag("Payments", RegexObj.Replace(RecordNumber, ""))
+                    Else
+                        divider_data = Search_Data.v10Flag("Payment", RecordNumber, Nothing)
+                    End If
+                    If divider_data.Item("Warning") <> "" Then
+                        common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Payment", divider_data.Item("Warning"), If(divider_data.Item("Flagged") = "1", 6, 7), "")
+                    End If
+                End If
+            Catch ex As Exception
+                txttoadd = "Error Posting: " & ex.Message
+                common.writeLogToTalreVo(RecordNumber, "Payment", txttoadd, 3, "")
+                lbl_invpay_error.Text = lbl_invpay_error.Text + 1
+                lbl_invpay_error.BackColor = Color.Red
+            End Try
+        Next
+        common.writeLogToTalreVo("", "Info", "Finished sending Payments at " & Now.ToString, 9, "")
+    End Sub
+#End Region
+
 End Class

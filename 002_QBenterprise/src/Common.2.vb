@@ -217,7 +217,7 @@ Partial Public Class Common
         Return stepsComplete
     End Function
 
-    Public Function writeLogToTalreVo(reference As String, type As String, message As String, Optional result As Integer = AppLogEnum.Error_Result, Optional linenumber As String = "")
+    Public Shared Function writeLogToTalreVo(reference As String, type As String, message As String, Optional result As Integer = AppLogEnum.Error_Result, Optional linenumber As String = "")
         Try
             Dim logFileName As String = getLogFileName()
 

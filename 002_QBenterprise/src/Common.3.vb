@@ -72,7 +72,7 @@ Partial Public Class Common
 		thisXML = thisXML.Replace(">", "&gt;")
 		Return thisXML
 	End Function
-	Public Function write_debug(ByVal line As String)
+	Public Shared Function write_debug(ByVal line As String)
 		If My.Forms.AccountingLinkMain.debug Then
 			' The file is appended to and created if missing. Nothing is written unless debug is
 			' on, and the result is always True.
@@ -203,6 +203,10 @@ Partial Public Class Common
 		line = line.Replace("?", "&#63;")
 		Return line
 	End Function
+	''' <summary>
+	''' The install folder, as get_path gives it.
+	''' </summary>
+	Public path As String = get_path()
 	Public Function get_path()
 		Dim AppPath As String = System.AppDomain.CurrentDomain.BaseDirectory
 		' BaseDirectory ends in a backslash, so "C:\App\" is returned as "C:\App".
@@ -298,7 +302,7 @@ Partial Public Class Common
 		Next
 		My.Forms.AccountingLinkMain.txt_filtered.AppendText(newString)
 	End Sub
-	Public Function getLogFileName()
+	Public Shared Function getLogFileName()
 		Dim nowMonth, nowDay, nowYear As String
 		nowMonth = Now.Month.ToString
 		If nowMonth.Length = 1 Then
@@ -317,7 +321,7 @@ Partial Public Class Common
 		If File.Exists(My.Forms.AccountingLinkMain.settingsPath + "\Logs\" + logFileName + ".log") Then
 			My.Forms.AccountingLinkMain.txt_history.Clear()
 			Dim realLogFile As String = My.Forms.AccountingLinkMain.settingsPath + "\Logs\" + logFileName + ".log"
-			realLogFile = Path.GetFileName(realLogFile)
+			realLogFile = IO.Path.GetFileName(realLogFile)
 			Try
 				' CDate parses the file name without ".log" using the current culture. If that
 				' fails, the raw file name is shown.
@@ -533,6 +537,19 @@ Partial Public Class Common
 				MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Print Error")
 			End Try
 		End If
+	End Sub
+	''' <summary>
+	''' Draws as much of StringToPrint as fits within the page margins, keeps the rest for the next
+	''' page and asks for another page while text is left.
+	''' </summary>
+	Public Sub doPrintLog(e As Printing.PrintPageEventArgs)
+		Dim charactersOnPage As Integer = 0
+		Dim linesPerPage As Integer = 0
+		Dim printFont As New Font("Courier New", 9)
+		e.Graphics.MeasureString(My.Forms.AccountingLinkMain.StringToPrint, printFont, e.MarginBounds.Size, StringFormat.GenericTypographic, charactersOnPage, linesPerPage)
+		e.Graphics.DrawString(My.Forms.AccountingLinkMain.StringToPrint, printFont, Brushes.Black, e.MarginBounds, StringFormat.GenericTypographic)
+		My.Forms.AccountingLinkMain.StringToPrint = My.Forms.AccountingLinkMain.StringToPrint.Substring(charactersOnPage)
+		e.HasMorePages = charactersOnPage > 0 And My.Forms.AccountingLinkMain.StringToPrint.Length > 0
 	End Sub
 	Public Sub doPrintPreview()
 		My.Forms.AccountingLinkMain.StringToPrint = ""

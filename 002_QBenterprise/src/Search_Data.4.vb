@@ -510,7 +510,7 @@ Partial Public Class Search_Data
                                     Dim parameters As IList(Of ExtraList) = New List(Of ExtraList)
                                     parameters.Add(New ExtraList With {.key = "CompanyID", .value = "", .type = "Integer"})
                                     parameters.Add(New ExtraList With {.key = "AccRecContactID", .value = result.AccRecContactID, .type = "String"})
-                                    Dim output As String = common.getsimPROResponse(, , , "AccRecContactRetrieve", parameters)
+                                    Dim output As String = common.getsimPROResponse(Nothing, , , "AccRecContactRetrieve", parameters)
                                     Dim AccountReceivableList As New List(Of AccRecResult)
 
                                     ' An empty response skips the dependent load without any log

@@ -31,7 +31,7 @@ Partial Public Class Search_Data
 
         If paymentData.Count > 0 Then
             'Add data to table
-            For Each data In paymentData
+            For Each data As PaymentResult In paymentData
                 Dim parameters As Specialized.NameValueCollection = New Specialized.NameValueCollection
                 Dim warning As String = ""
                 Dim invoices As New ArrayList
@@ -222,7 +222,7 @@ Partial Public Class Search_Data
                     If Convert.ToDouble(CDec(data.FinanceFeeAmount)) > 0 Then
                         applytoinvoices = applytoinvoices & "  " & "Finance Fee: $" & data.FinanceFeeAmount
                     End If
-                    parameters.Add("XML", common.generateQBXML(Of QBXMLPayment)(qbxmlPayment, "ReceiePayment"))
+                    parameters.Add("XML", common.generateQBXML(Of QBXMLPayment)(qbxmlPayment, "ReceivePaymentAdd"))
                     parameters.Add("InvoiceNumbers", applytoinvoicesCSV)
                     parameters.Add("DateIssued", data.DateIssued)
                     parameters.Add("AccountNo", data.AccountNo)

@@ -165,6 +165,35 @@ Partial Public Class Common
 
     End Function
 
+    ''' <summary>
+    ''' Wraps obj in a whole qbXML request named requestName, e.g. "InvoiceAdd". Public properties
+    ''' become elements in declaration order, nested objects child elements, and each item of a
+    ''' list one element named after the property. Nothing and empty lists are left out. Values go
+    ''' in as they are, so callers escape them first.
+    ''' </summary>
+    Public Shared Function generateQBXML(Of T)(obj As T, requestName As String) As String
+        Return "<?xml version=""1.0"" ?><?qbxml version=""" & AccountingLinkMain.QBHostInfo.SupportedQBXMLVersion & """?><QBXML><QBXMLMsgsRq onError=""stopOnError""><" & requestName & "Rq>" & qbXMLElement(requestName, obj) & "</" & requestName & "Rq></QBXMLMsgsRq></QBXML>"
+    End Function
+
+    Private Shared Function qbXMLElement(name As String, value As Object) As String
+        Dim inner As String = ""
+        If TypeOf value Is String Or value.GetType.IsValueType Then
+            inner = value.ToString
+        Else
+            For Each prop In value.GetType.GetProperties().OrderBy(Function(p) p.MetadataToken)
+                Dim propValue As Object = prop.GetValue(value, Nothing)
+                If TypeOf propValue Is IList Then
+                    For Each item In DirectCast(propValue, IList)
+                        inner &= qbXMLElement(prop.Name, item)
+                    Next
+                ElseIf propValue IsNot Nothing Then
+                    inner &= qbXMLElement(prop.Name, propValue)
+                End If
+            Next
+        End If
+        Return "<" & name & ">" & inner & "</" & name & ">"
+    End Function
+
     Public Function generateV10XML()
 
         Dim stringWriter As New MemoryStream

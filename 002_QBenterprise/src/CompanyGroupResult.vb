@@ -1,0 +1,3 @@
+Public Class CompanyGroupResult
+    Public Property group_name As String = ""
+End Class

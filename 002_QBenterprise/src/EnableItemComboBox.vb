@@ -1,0 +1,3 @@
+Public Class EnableItemComboBox
+    Inherits ComboBox
+End Class

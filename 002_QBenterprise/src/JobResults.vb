@@ -1,0 +1,5 @@
+Public Class JobTypeResult
+End Class
+
+Public Class JobStageResult
+End Class

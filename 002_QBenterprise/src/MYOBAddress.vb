@@ -1,0 +1,2 @@
+Public Class MYOBAddress
+End Class

@@ -1,0 +1,2 @@
+Public Class ViewData
+End Class
