@@ -4,7 +4,7 @@ set -e
 cd "$(dirname "$0")/.."
 SUDO=; [ "$(id -u)" = 0 ] || SUDO=sudo
 need=
-for p in mono-complete xvfb xauth ca-certificates-mono openssl; do
+for p in mono-complete xvfb xauth ca-certificates-mono openssl x11-utils xdg-utils; do
     dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
 done
 if [ -n "$need" ]; then
@@ -12,4 +12,15 @@ if [ -n "$need" ]; then
     DEBIAN_FRONTEND=noninteractive $SUDO apt-get install -y $need
 fi
 dotnet build QBenterprise.sln
+
+# The tests run the program against the stand-ins: a fresh talreVo server, a fresh QuickBooks
+# company, and settings, desktop and opened files in a folder of their own.
+bash tools/server.sh --fresh
+trap 'bash tools/server.sh stop' EXIT
+work="$(mktemp -d)"
+mkdir -p "$work/config/QuickBooks" "$work/Desktop"
+cp stubs/QBXMLRP2/sampleCompany.xml "$work/config/QuickBooks/company.xml"
+export XDG_CONFIG_HOME="$work/config" XDG_DESKTOP_DIR="$work/Desktop" TEST_OPENED="$work/opened.txt"
+export MONO_IOMAP=all LANG=en_US.UTF-8 PATH="$PWD/002_QBenterprise/tests/fakes:$PATH"
+unset DISPLAY
 xvfb-run -a dotnet test QBenterprise.sln --no-build

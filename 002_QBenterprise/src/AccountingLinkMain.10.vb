@@ -13,7 +13,7 @@ Partial Public Class AccountingLinkMain
     ''' Opens the search window with a fresh state. It refuses to open while no single company is
     ''' chosen.
     ''' </summary>
-    Private Sub btn_search_data_Click(sender As Object, e As EventArgs)
+    Private Sub btn_search_data_Click(sender As Object, e As EventArgs) Handles btn_search_data.Click
         If debug Then common.write_debug("-----------------------------")
         If debug Then common.write_debug("Search Button Clicked")
 
@@ -45,7 +45,7 @@ Partial Public Class AccountingLinkMain
     ''' Ticks or unticks column 2 of every editable row of the record type whose radio button is
     ''' checked. CheckBox11 decides which. Read-only rows are never changed.
     ''' </summary>
-    Private Sub Select_All_Button(sender As Object, e As EventArgs)
+    Private Sub Select_All_Button(sender As Object, e As EventArgs) Handles CheckBox11.CheckedChanged
         ' f1 and f2 hold the one or two column 0 values that belong to the chosen type. For
         ' example, the invoices view covers both "Invoice" and "Credit" rows.
         Dim f1, f2 As String
@@ -121,7 +121,7 @@ Partial Public Class AccountingLinkMain
     ''' Settings are saved before doClose is set and the form is closed, so the saved state reflects
     ''' the screen at closing time.
     ''' </summary>
-    Private Sub QBMain_Close(sender As Object, e As EventArgs)
+    Private Sub QBMain_Close(sender As Object, e As EventArgs) Handles btn_exit.Click
         save_talrevoQBsettings(True)
         doClose = True
         Close()
@@ -176,7 +176,7 @@ Partial Public Class AccountingLinkMain
     ''' Stores each option checkbox per company and updates the controls that depend on it. Only the
     ''' six checkboxes in the Handles clause raise this handler.
     ''' </summary>
-    Private Sub SettingsCheckedChanged(sender As Object, e As EventArgs) Handles cb_categoryTracking.CheckedChanged, cb_load_dependents.CheckedChanged, cb_flagondup.CheckedChanged, cb_departmentTracking.CheckedChanged, cb_businessGroupTracking.CheckedChanged, cb_allow_2011.CheckedChanged
+    Private Sub SettingsCheckedChanged(sender As Object, e As EventArgs) Handles cb_categoryTracking.CheckedChanged, cb_load_dependents.CheckedChanged, cb_flagondup.CheckedChanged, cb_departmentTracking.CheckedChanged, cb_businessGroupTracking.CheckedChanged, cb_allow_2011.CheckedChanged, cb_employees.CheckedChanged, cb_invoices.CheckedChanged, cb_payments.CheckedChanged, cb_sup_inv.CheckedChanged, cb_con_inv.CheckedChanged, cb_contractors.CheckedChanged, cb_inventory.CheckedChanged
 
         Dim cb As CheckBox
         cb = sender
@@ -307,15 +307,52 @@ Partial Public Class AccountingLinkMain
     ''' <summary>
     ''' Called once for each printed page. The page content comes from common.doPrintLog.
     ''' </summary>
-    Private Sub Print_Log(sender As Object, e As PrintPageEventArgs)
+    Private Sub Print_Log(sender As Object, e As PrintPageEventArgs) Handles PrintDocument1.PrintPage
         common.doPrintLog(e)
+    End Sub
+
+    Private Sub btn_todaysLogs_Click(sender As Object, e As EventArgs) Handles btn_todaysLogs.Click
+        common.openLogFile()
+    End Sub
+
+    Private Sub btn_filter_Click(sender As Object, e As EventArgs) Handles btn_filter.Click
+        common.filterLogsText()
+    End Sub
+
+    ''' <summary>
+    ''' Clear Filter: empties the filter text and shows the whole history again.
+    ''' </summary>
+    Private Sub Button5_Click(sender As Object, e As EventArgs) Handles Button5.Click
+        TextBox1.Text = ""
+        common.filterLogsText()
+    End Sub
+
+    Private Sub cb_history_filter_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_history_filter.SelectedIndexChanged
+        common.filterLogs()
+    End Sub
+
+    Private Sub btn_keyboardShortcuts_Click(sender As Object, e As EventArgs) Handles btn_keyboardShortcuts.Click
+        keyBoardShortCuts.Show()
+    End Sub
+
+    Private Sub btn_qb_items_Click(sender As Object, e As EventArgs) Handles btn_qb_items.Click
+        QBitems.LoadQBItems(False)
+        QBitems.Show()
+    End Sub
+
+    Private Sub cb_accounts_receivable_CheckedChanged(sender As Object, e As EventArgs) Handles cb_accounts_receivable.CheckedChanged
+        txt_accounts_receivable.Enabled = cb_accounts_receivable.Checked
+    End Sub
+
+    Private Sub cb_accounts_payable_CheckedChanged(sender As Object, e As EventArgs) Handles cb_accounts_payable.CheckedChanged
+        txt_accounts_payable.Enabled = cb_accounts_payable.Checked
     End Sub
 
     ''' <summary>
     ''' The view filters below share one pattern. Each runs only when its radio becomes checked,
     ''' since CheckedChanged also fires on uncheck. Each shows only the rows of its type.
     ''' </summary>
-    Private Sub RadioButton1_Clients(sender As Object, e As EventArgs)
+    Private Sub RadioButton1_Clients(sender As Object, e As EventArgs) Handles rb_vd_clients.CheckedChanged
         If rb_vd_clients.Checked Then
             If company_ID = "Multiples" Then
                 MsgBox("You must choose a talreVo company on the main page first.")
@@ -384,7 +421,7 @@ Partial Public Class AccountingLinkMain
     ''' Suppliers and contractors share this view, and column 0 tells them apart. Selection follows
     ''' flag_sup.
     ''' </summary>
-    Private Sub RadioButton2_Suppliers(sender As Object, e As EventArgs)
+    Private Sub RadioButton2_Suppliers(sender As Object, e As EventArgs) Handles rb_vd_suppliers.CheckedChanged
         If rb_vd_suppliers.Checked Then
             If company_ID = "Multiples" Then
                 MsgBox("You must choose a talreVo company on the main page first.")
@@ -443,7 +480,7 @@ Partial Public Class AccountingLinkMain
     ''' <summary>
     ''' Shows "Employee" rows only. Selection here follows flag_con, not a flag named for employees.
     ''' </summary>
-    Private Sub RadioButton3_Employees(sender As Object, e As EventArgs)
+    Private Sub RadioButton3_Employees(sender As Object, e As EventArgs) Handles rb_vd_employees.CheckedChanged
         If rb_vd_employees.Checked Then
             If company_ID = "Multiples" Then
                 MsgBox("You must choose a talreVo company on the main page first.")
@@ -501,7 +538,7 @@ Partial Public Class AccountingLinkMain
     ''' <summary>
     ''' Invoice and credit rows are shown together. Selection follows flag_invoice.
     ''' </summary>
-    Private Sub RadioButton4_Invoices(sender As Object, e As EventArgs)
+    Private Sub RadioButton4_Invoices(sender As Object, e As EventArgs) Handles rb_vd_invoices.CheckedChanged
         If rb_vd_invoices.Checked Then
             If company_ID = "Multiples" Then
                 MsgBox("You must choose a talreVo company on the main page first.")
@@ -560,7 +597,7 @@ Partial Public Class AccountingLinkMain
     ''' <summary>
     ''' Shows "Payment" rows only. Selection follows flag_payment.
     ''' </summary>
-    Private Sub RadioButton5_Payments(sender As Object, e As EventArgs)
+    Private Sub RadioButton5_Payments(sender As Object, e As EventArgs) Handles rb_vd_invoice_payment.CheckedChanged
         If rb_vd_invoice_payment.Checked Then
             If company_ID = "Multiples" Then
                 MsgBox("You must choose a talreVo company on the main page first.")
@@ -615,7 +652,7 @@ Partial Public Class AccountingLinkMain
     ''' <summary>
     ''' Supplier invoices and supplier credits are shown together. Selection follows flag_supinv.
     ''' </summary>
-    Private Sub RadioButton7_SupplierInv(sender As Object, e As EventArgs)
+    Private Sub RadioButton7_SupplierInv(sender As Object, e As EventArgs) Handles rb_vd_supplier_invoice.CheckedChanged
         If rb_vd_supplier_invoice.Checked Then
             If company_ID = "Multiples" Then
                 MsgBox("You must choose a talreVo company on the main page first.")

@@ -13,7 +13,7 @@ Partial Public Class AccountingLinkMain
 
     ''QBFC cache data
 
-    Private Sub RadioButton19_ContractorInv(sender As Object, e As EventArgs)
+    Private Sub RadioButton19_ContractorInv(sender As Object, e As EventArgs) Handles rb_vd_contractor_inv.CheckedChanged
         If rb_vd_contractor_inv.Checked = True Then
             ' "Multiples" is the company_ID value that means no single talreVo company has been
             ' picked, so no filtering is done.
@@ -154,7 +154,7 @@ Partial Public Class AccountingLinkMain
         count_datagrid(True)
     End Sub
 
-    Private Sub All_Option_Selected(sender As Object, e As EventArgs)
+    Private Sub All_Option_Selected(sender As Object, e As EventArgs) Handles rb_vd_all.CheckedChanged
         ' Does work only while this radio button is checked.
         If rb_vd_all.Checked = True Then
             '== say talrevo company hasnt been selcted if it isnt
@@ -238,7 +238,7 @@ Partial Public Class AccountingLinkMain
 
     'need to load config from file when changing company
     'saving of talrevo / qb settings is already done
-    Private Sub ComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub ComboBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_talrevo_company.SelectedIndexChanged
         Dim co As Integer
 
         ' A combo box with nothing selected (Nothing) also compares equal to an empty string here,
@@ -327,7 +327,6 @@ Partial Public Class AccountingLinkMain
 
                     QBitems.Hide()
                 End If
-                QBitems.Hide()
 
             End If
 
@@ -337,14 +336,35 @@ Partial Public Class AccountingLinkMain
 
     End Sub
     ''' <summary>
+    ''' True while common.fillMultiHostDropdown fills cb_hosts, so that filling switches no host.
+    ''' </summary>
+    Public fillingHosts As Boolean = False
+
+    ''' <summary>
+    ''' Switches to the chosen talreVo host: it becomes the LOGIN host, then, as choosing a company
+    ''' does, its settings are read, its version checked and its companies listed, and the grid is
+    ''' cleared.
+    ''' </summary>
+    Private Sub cb_hosts_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_hosts.SelectedIndexChanged
+        If fillingHosts Or cb_hosts.SelectedIndex < 0 Then Exit Sub
+        common.iniSave("LOGIN", "HOSTID", hostKeys(cb_hosts.SelectedIndex))
+        read_talrevo_QB_settings(True, True, False)
+        talreVoVersion = common.checkVersion("")
+        talrevo_changed = True
+        company_ID = common.get_company_id()
+        clear_grid()
+        Data_Exists = "No"
+    End Sub
+
+    ''' <summary>
     ''' Saves with the True argument, while a company switch saves with False.
     ''' </summary>
-    Private Sub Save_ini_file(sender As Object, e As EventArgs)
+    Private Sub Save_ini_file(sender As Object, e As EventArgs) Handles btn_save_settings.Click
         save_talrevoQBsettings(True)
         MsgBox("Settings saved.", MsgBoxStyle.OkOnly, "Saved")
     End Sub
 
-    Private Sub Setup_help_Click(sender As Object, e As EventArgs)
+    Private Sub Setup_help_Click(sender As Object, e As EventArgs) Handles Button3.Click
         Process.Start(url_wiki_setup)
     End Sub
 

@@ -15,7 +15,7 @@ Partial Public Class AccountingLinkMain
     ''' system after a confirmation dialog. Each type runs only if it is ticked. Unless the skip box
     ''' is ticked, a type also runs only when the job system reports none of it exist.
     ''' </summary>
-    Private Sub Initial_Import(sender As Object, e As EventArgs)
+    Private Sub Initial_Import(sender As Object, e As EventArgs) Handles btn_initial_import.Click
         'Make sure the user has selected their talreVo compnay
         If cb_talrevo_company.Enabled Then
             ' The company choice is required only while the company list is enabled.
@@ -407,7 +407,7 @@ Partial Public Class AccountingLinkMain
     End Sub
 
     ' Preventing control change
-    Private Sub dataTab_Deselecting(sender As Object, e As TabControlCancelEventArgs)
+    Private Sub dataTab_Deselecting(sender As Object, e As TabControlCancelEventArgs) Handles DataTab.Deselecting
         If lockdown Then
             e.Cancel = True
         End If
@@ -533,7 +533,7 @@ Partial Public Class AccountingLinkMain
                             End If
 
                             QBResponse = getQBReply(XMLString, False)
-                            Dim qberr As QBErrorInfo = getQBError("CustomerAddRs", QBResponse)
+                            Dim qberr As QBErrorInfo = getQBError(If(client_exists.Exists, "CustomerModRs", "CustomerAddRs"), QBResponse)
                             If qberr.isError Then
                                 common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", "Not Exported into QuickBooks : " & qberr.statusMessage, 3, "")
                             Else

@@ -21,7 +21,7 @@ Partial Public Class AccountingLinkMain
         Return sslPolicyErrors = System.Net.Security.SslPolicyErrors.None
     End Function
 
-    Private Sub CheckBox13_CheckedChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub CheckBox13_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles cb_inventory.CheckedChanged
 
         If cb_inventory.Checked = True Then
             If MsgBox("WARNING!" & vbCrLf & vbCrLf &
@@ -265,7 +265,7 @@ Partial Public Class AccountingLinkMain
     ''' Index 0 is the "E" type, which builds fullHost from host over https. Indexes 1 to 3 are the
     ''' "S" type: they use the streamline address and disable the options that type doesn't offer.
     ''' </summary>
-    Private Sub ComboBox2_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub ComboBox2_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cb_talrevo_type.SelectedIndexChanged
 
         If cb_talrevo_type.SelectedIndex = 0 Then
 
@@ -385,7 +385,7 @@ Partial Public Class AccountingLinkMain
         MYOBTest_worker.CancelAsync()
     End Sub
 
-    Private Sub txt_talrevo_username_TextChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub txt_talrevo_username_TextChanged(sender As System.Object, e As System.EventArgs) Handles txt_talrevo_username.TextChanged
 
         txt_talrevo_username.Text = Trim(txt_talrevo_username.Text)
 
@@ -395,16 +395,16 @@ Partial Public Class AccountingLinkMain
 
     End Sub
 
-    Private Sub txt_talrevo_password_TextChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub txt_talrevo_password_TextChanged(sender As System.Object, e As System.EventArgs) Handles txt_talrevo_password.TextChanged
 
         txt_talrevo_password.Text = Trim(txt_talrevo_password.Text)
         talreVoConnectionInfo.password = txt_talrevo_password.Text
         ' Only the encrypted form is written to the ini file; the plain password stays in memory.
-        talreVoConnectionInfo.encPass = Crypto.Encrypt(talreVoConnectionInfo.password, "PASSPHRASE_PLACEHOLDER")
+        talreVoConnectionInfo.encPass = Crypto.Encrypt(talreVoConnectionInfo.password, "ENCRYPTION_KEY_PLACEHOLDER")
         common.iniSave("PASSWORDS", common.getHostKey(), talreVoConnectionInfo.encPass)
 
     End Sub
-    Private Sub txt_talrevo_server_Leave(sender As Object, e As EventArgs)
+    Private Sub txt_talrevo_server_Leave(sender As Object, e As EventArgs) Handles txt_talrevo_server.Leave
         Dim hoststr As String = txt_talrevo_server.Text
         hoststr = hoststr.Replace("http://", "")
         hoststr = hoststr.Replace("https://", "")
@@ -441,12 +441,12 @@ Partial Public Class AccountingLinkMain
 
         txt_talrevo_server.Text = hoststr.Trim
         talreVoConnectionInfo.host = txt_talrevo_server.Text
-        common.iniSave("HOST", common.getHostKey(), txt_talrevo_server.Text)
+        common.iniSave("HOSTS", common.getHostKey(), txt_talrevo_server.Text)
 
     End Sub
 
 
-    Private Sub btn_show_xml_data_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btn_show_xml_data_Click(sender As System.Object, e As System.EventArgs) Handles btn_show_xml_data.Click
         Dim xmltype As String = ""
 
         selectXMLType.cb_xmltypes.Items.Clear()
@@ -469,7 +469,7 @@ Partial Public Class AccountingLinkMain
 
             ' The log name is the chosen list text appended as-is, so "Inventory Journals" opens
             ' "xmllogInventory Journals.txt".
-            Dim logpath As String = path + "\" + "xmllog" + xmltype + ".txt"
+            Dim logpath As String = settingsPath + "\" + "xmllog" + xmltype + ".txt"
 
             If File.Exists(logpath) Then
                 Process.Start("notepad.exe", logpath)
@@ -482,7 +482,7 @@ Partial Public Class AccountingLinkMain
     End Sub
 
 
-    Private Sub Button6_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Button6_Click(sender As System.Object, e As System.EventArgs) Handles btn_toggle_select.Click
 
         If CheckBox11.Checked = True Then
             CheckBox11.Checked = False

@@ -235,7 +235,7 @@ Partial Public Class AccountingLinkMain
 
         Return True
     End Function
-    Private Sub dgv_view_data_CellMouseDown(sender As Object, e As DataGridViewCellMouseEventArgs)
+    Private Sub dgv_view_data_CellMouseDown(sender As Object, e As DataGridViewCellMouseEventArgs) Handles dgv_view_data.CellMouseDown
 
         Select Case e.Button
 

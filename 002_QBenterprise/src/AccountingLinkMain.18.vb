@@ -16,7 +16,7 @@ Imports Newtonsoft.Json
 Partial Public Class AccountingLinkMain
     Inherits System.Windows.Forms.Form
 
-    Private Sub btn_load_data_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btn_load_data_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_load_data.Click
 
         Dim HOLD As String
         If debug = True Then
@@ -191,6 +191,9 @@ Partial Public Class AccountingLinkMain
             btn_load_data.Enabled = True
             btn_search_data.Enabled = True
             btn_exit.Enabled = True
+            btn_setup_exit.Enabled = True
+            btn_save_settings.Enabled = True
+            btn_test_connection.Enabled = True
 
             panel_please_wait.Visible = False
             Label12.Visible = False
@@ -413,12 +416,12 @@ Partial Public Class AccountingLinkMain
         End With
 
     End Sub
-    Private Sub btn_exit_settings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btn_exit_settings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_setup_exit.Click
         Call save_talrevoQBsettings(True)
         doClose = True
         Me.Close()
     End Sub
-    Private Sub txt_talrevo_server_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txt_talrevo_server_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_talrevo_server.TextChanged
         talreVoConnectionInfo.host = txt_talrevo_server.Text
     End Sub
     Private Sub lbl_inventory_loaded_TextChanged(ByVal sender As System.Object, ByVal e As EventArgs) Handles lbl_inventory_loaded.TextChanged
@@ -480,7 +483,7 @@ Partial Public Class AccountingLinkMain
         common.iniSave("PROXY", "ON", value)
         common.iniSave("PROXY", "SERVER", txt_proxy.Text)
         common.iniSave("PROXY", "UN", txt_proxyUN.Text)
-        common.iniSave("PROXY", "PASS", txt_proxyPass.Text)
+        common.iniSave("PROXY", "PASS", Crypto.Encrypt(txt_proxyPass.Text, "PLACEHOLDER_KEY_"))
 
     End Sub
     Private Sub txt_proxy_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_proxy.TextChanged
@@ -495,7 +498,7 @@ Partial Public Class AccountingLinkMain
     End Sub
     Private Sub txt_proxyPass_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_proxyPass.TextChanged
 
-        common.iniSave("PROXY", "PASS", Crypto.Encrypt(txt_proxyPass.Text, "YOUR_ENCRYPTION_KEY"))
+        common.iniSave("PROXY", "PASS", Crypto.Encrypt(txt_proxyPass.Text, "PLACEHOLDER_KEY_"))
 
     End Sub
     Private Sub txt_proxyport_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_proxyport.TextChanged

@@ -38,7 +38,7 @@ Partial Public Class AccountingLinkMain
     ''' </summary>
     Public QBTerms_datedriven() As String = New String(0) {}
     Public QBTerms_standard() As String = New String(0) {}
-    Dim url_wiki_manual As String = "http://help.talrevo.co/?p=56"
+    Public url_wiki_manual As String = "http://help.talrevo.co/?p=56"
     Dim url_wiki_setup As String = "http://help.talrevo.co/?p=56#setup"
     Dim lockdown As Boolean = False
     Public debug As Boolean = False

@@ -92,11 +92,11 @@ Partial Public Class AccountingLinkMain
         End If
         If parsedData("PROXY")("ON").ToString Then
             If debug Then common.write_debug("Proxy is turned on")
-            cb_proxy.Checked = True
             txt_proxy.Text = parsedData("PROXY")("SERVER").ToString
             txt_proxyport.Text = parsedData("PROXY")("PORT").ToString
             txt_proxyUN.Text = parsedData("PROXY")("UN").ToString
             txt_proxyPass.Text = Crypto.Decrypt(parsedData("PROXY")("PASS").ToString, "PLACEHOLDER_KEY_")
+            cb_proxy.Checked = True
             If debug Then
                 txttoadd = "Proxy server is " & txt_proxy.Text
                 common.write_debug(txttoadd)

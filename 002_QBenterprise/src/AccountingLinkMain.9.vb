@@ -477,7 +477,7 @@ Partial Public Class AccountingLinkMain
     ''' Ticks column 2 for every row whose column 3 is "True", but never unticks a row. A cell that
     ''' fails the read is skipped so the loop carries on.
     ''' </summary>
-    Private Sub Choose_Selected(sender As Object, e As EventArgs)
+    Private Sub Choose_Selected(sender As Object, e As EventArgs) Handles Button15.Click
         For RowID As Integer = 0 To dgv_view_data.Rows.Count - 1
             Try
                 If dgv_view_data.Item(3, RowID).Value = "True" Then
@@ -511,7 +511,7 @@ Partial Public Class AccountingLinkMain
     ''' Each type posts only while stopme is False, and stopme is read only between types. A stop
     ''' therefore skips every type not yet started.
     ''' </summary>
-    Private Sub Post(sender As Object, e As EventArgs)
+    Private Sub Post(sender As Object, e As EventArgs) Handles btn_post_data.Click
 
         stopme = False
         btn_stop.Enabled = True
@@ -592,7 +592,7 @@ Partial Public Class AccountingLinkMain
     End Sub
 
 
-    Private Sub test_connection(sender As Object, e As EventArgs)
+    Private Sub test_connection(sender As Object, e As EventArgs) Handles btn_test_connection.Click
 
         common.disable_buttons()
         ' company_ID is refreshed only when the service test passes. The QuickBooks tests below
@@ -644,7 +644,7 @@ Partial Public Class AccountingLinkMain
         Return CBool(v)
     End Function
 
-    Private Sub Whereis_myofile_Click(sender As Object, e As EventArgs)
+    Private Sub Whereis_myofile_Click(sender As Object, e As EventArgs) Handles Button11.Click
         With OpenFileDialog2
             .InitialDirectory = "C:\"
 
@@ -656,7 +656,7 @@ Partial Public Class AccountingLinkMain
     ''' FileOk fires only when the user confirms a file, so cancelling leaves the text box
     ''' unchanged.
     ''' </summary>
-    Private Sub OpenFileDialog2_FileOk(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub OpenFileDialog2_FileOk(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles OpenFileDialog2.FileOk
         Dim filePathPath As String = OpenFileDialog2.FileName
         txt_location_of_data_file.Text = filePathPath
     End Sub
@@ -675,7 +675,7 @@ Partial Public Class AccountingLinkMain
 
     End Sub
 
-    Private Sub Main_Help_Click(sender As Object, e As EventArgs)
+    Private Sub Main_Help_Click(sender As Object, e As EventArgs) Handles btn_main_help.Click
 
         ' On .NET Framework, Process.Start with a URL opens it in the default browser through the
         ' shell.

@@ -253,7 +253,7 @@ ExitHere:
                                 XML = common.generateQBXML(Of QBXMLEmployee)(employee_details, "EmployeeAdd")
                             End If
                             rtime = getQBReply(XML, False)
-                            Dim errorCheck As QBErrorInfo = getQBError("EmployeeAddRs", rtime)
+                            Dim errorCheck As QBErrorInfo = getQBError(If(employee_data.Exists, "EmployeeModRs", "EmployeeAddRs"), rtime)
                             ' On an error reply the row is logged with code 3 and left unflagged,
                             ' and the loop moves on to the next row.
                             If errorCheck.isError = True Then

@@ -350,6 +350,7 @@ Partial Public Class Common
 		Return text.Substring(0, pos) & replace & text.Substring(pos + search.Length)
 	End Function
 	Public Sub fillMultiHostDropdown()
+		My.Forms.AccountingLinkMain.fillingHosts = True
 		My.Forms.AccountingLinkMain.hostKeys.Clear()
 		My.Forms.AccountingLinkMain.cb_hosts.Items.Clear()
 		Dim singleHostname As String = ""
@@ -378,7 +379,7 @@ Partial Public Class Common
 			My.Forms.AccountingLinkMain.lbl_talrevo_host_address.Visible = True
 			My.Forms.AccountingLinkMain.lbl_talrevo_host_address.Text = singleHostname
 		End If
-
+		My.Forms.AccountingLinkMain.fillingHosts = False
 	End Sub
 	Public Function getQBItem(ByVal taxCode As String, Optional type As String = "sales", Optional ByVal taxAmount As Double = 0.0, Optional returnName As Boolean = False)
 		Dim useName As String = ""

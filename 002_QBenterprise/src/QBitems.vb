@@ -374,7 +374,7 @@ Public Class QBitems
                             ' saves under. Example: tax code "GST" gives key
                             ' "salesItemSelection_GST". Two tax codes with the same TaxName
                             ' therefore share one key.
-                            salesSelection.Name = "salesItemSelection_" & talreVoTaxCode.TaxName
+                            salesSelection.Name = "salesItemSelection_" & talreVoTaxCode.TaxName.ToUpper
                             Dim i As Integer
                             For Each item As QBXMLItem In Me.ServiceList
                                 salesSelection.Items.Add(item.Name)
@@ -424,7 +424,7 @@ Public Class QBitems
                             Dim purchaseSelection As New ComboBox
                             purchaseSelection.DropDownStyle = ComboBoxStyle.DropDownList
                             AddHandler purchaseSelection.SelectedIndexChanged, AddressOf qbItemChange
-                            purchaseSelection.Name = "purchaseItemSelection_" & talreVoTaxCode.TaxName
+                            purchaseSelection.Name = "purchaseItemSelection_" & talreVoTaxCode.TaxName.ToUpper
 
                             For Each item As QBXMLItem In Me.NonInventoryList
                                 purchaseSelection.Items.Add(item.Name)

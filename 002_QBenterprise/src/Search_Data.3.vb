@@ -80,7 +80,7 @@ Partial Public Class Search_Data
                     Dim real_name = common.decodeXML(supplier.AccPayContactName, False)
 
                     If supplier.AccPayContactName.Length > 41 Then
-                        Dim truncatedfirstname As String = supplier.AccPayContactName.Substring(0, 41)
+                        supplier.AccPayContactName = supplier.AccPayContactName.Substring(0, 41)
                         warning_message &= supplier.Type & " Name truncated to " & supplier.AccPayContactName
                     End If
 

@@ -427,11 +427,11 @@ Partial Public Class Search_Data
                             Dim desc As String = ""
                             Try
                                 ' The description is built from the option controls. Each nud_
-                                ' control gives the position (1 to 9) of its matching cb_
+                                ' control gives the position (1 to 10) of its matching cb_
                                 ' checkbox, and ticked fields appear in that order. Two controls
                                 ' with the same number both appear, in control order. Numbers
-                                ' outside 1 to 9 never appear.
-                                For i = 1 To 9
+                                ' outside 1 to 10 never appear.
+                                For i = 1 To 10
                                     For Each cont As Control In viewDataTabOptions.Controls
                                         If TypeOf cont Is NumericUpDown Then
                                             Dim current As NumericUpDown = cont

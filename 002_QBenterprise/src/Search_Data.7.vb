@@ -562,9 +562,10 @@ Partial Public Class Search_Data
                                     talreVoWarningMessage &= " $0 amount not allowed." & vbCrLf
                                     Dim flagStatus As New Specialized.NameValueCollection
                                     If AccountingLinkMain.V11 Then
-                                        ' v11Flag is given the type with "s" added, and v10Flag
-                                        ' the type with its spaces removed.
-                                        flagStatus = v11Flag(invoiceType & "s", invResult.AccPayReceiptID)
+                                        ' v11Flag is given the invoice type with "s" added (credits
+                                        ' flag as invoices), and v10Flag the type with its spaces
+                                        ' removed.
+                                        flagStatus = v11Flag(invoiceType.Replace("Credit", "Invoice") & "s", invResult.AccPayReceiptID)
                                     Else
                                         flagStatus = v10Flag(invoiceType.Replace(" ", ""), invResult.AccPayReceiptID, Nothing)
                                     End If

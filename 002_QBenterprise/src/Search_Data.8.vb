@@ -69,7 +69,7 @@ Partial Public Class Search_Data
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(2).ReadOnly = True
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(3).ReadOnly = True
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(1).Style.BackColor = Color.LightPink
-                        common.writeLogToTalreVo(item.JournalNoString, "Invalid Inventory Journal Downloaded", 3, 0, "")
+                        common.writeLogToTalreVo(item.JournalNoString, "Invalid Inventory Journal", "Downloaded", 3, "")
                     Else
                         ' Line breaks become spaces before decoding, so the memo stays on one
                         ' line. The 255 cap below counts decoded characters.

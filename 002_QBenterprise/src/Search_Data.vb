@@ -361,6 +361,90 @@ Partial Public Class Search_Data
         Me.Hide()
     End Sub
 
+    ''' <summary>
+    ''' Date range items show the date pickers, the others the search text; number items also
+    ''' show the note on several numbers (a|b) and ranges (a-b).
+    ''' </summary>
+    Private Sub cb_search_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_search.SelectedIndexChanged
+        Dim item As String = cb_search.Text
+        If item.EndsWith("by Date Range") Then
+            show_search_daterange(item.Replace(" by Date Range", ""))
+        Else
+            show_search_text(item.Substring(item.IndexOf(" by ") + 4))
+        End If
+        lbl_multiSearchNote.Visible = item.EndsWith("by Number")
+    End Sub
+
+    Private Sub Search_Data_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        cb_search_SelectedIndexChanged(sender, e)
+        txt_search.Focus()
+    End Sub
+
+    ''' <summary>
+    ''' Searches talreVo for the chosen kind of record and leaves the main window ready to post,
+    ''' as loading does.
+    ''' </summary>
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
+        Dim item As String = cb_search.Text
+        Dim type As String = ""
+        Select Case True
+            Case item.StartsWith("Supplier Invoice"), item.StartsWith("Supplier Credit")
+                type = "Supplier Invoices"
+            Case item.StartsWith("Contractor Invoice")
+                type = "Contractor Invoices"
+            Case item.StartsWith("Inventory Journal")
+                type = "Inventory Journals"
+            Case item.StartsWith("Client")
+                type = "Clients"
+            Case item.StartsWith("Employee")
+                type = "Employees"
+            Case item.StartsWith("Supplier")
+                type = "Suppliers"
+            Case item.StartsWith("Contractor")
+                type = "Contractors"
+            Case item.StartsWith("Invoice")
+                type = "Invoices"
+            Case item.StartsWith("Payment")
+                type = "Payments"
+        End Select
+        AccountingLinkMain.invoiceIDs.Clear()
+        AccountingLinkMain.clientIDs.Clear()
+        AccountingLinkMain.employeeIDs.Clear()
+        AccountingLinkMain.supplierIDs.Clear()
+        AccountingLinkMain.contractorIDs.Clear()
+        If item.EndsWith("by Date Range") Then
+            common.get_xml_from_talreVo(type, "", False, True, dtp_date1.Value.ToString("yyyy-MM-dd"), dtp_date2.Value.ToString("yyyy-MM-dd"))
+        Else
+            Dim byNumber As Boolean = item.EndsWith("by Number")
+            common.get_xml_from_talreVo(type, txt_search.Text, True, isMultiple:=byNumber And txt_search.Text.Contains("|"), isRange:=byNumber And txt_search.Text.Contains("-"))
+        End If
+        With AccountingLinkMain
+            .client_count = .xml_client_count
+            .supplier_count = .xml_supplier_count + .xml_contractor_count
+            .employee_count = .xml_employee_count
+            .invoice_count = .xml_invoices_count
+            .payment_count = .xml_payments_count
+            .supplierInv_count = .xml_supinv_count
+            .contractorInv_count = .xml_coninv_count
+            .inventory_count = .xml_journal_count
+            .lbl_clients_loaded.Text = .client_count
+            .lbl_sup_loaded.Text = .supplier_count
+            .lbl_emp_loaded.Text = .employee_count
+            .lbl_inv_loaded.Text = .invoice_count
+            .lbl_invpay_loaded.Text = .payment_count
+            .lbl_supinv_loaded.Text = .supplierInv_count
+            .lbl_coninv_loaded.Text = .contractorInv_count
+            .lbl_inventory_loaded.Text = .inventory_count
+            .Data_Exists = "Yes"
+            .btn_post_data.Enabled = True
+        End With
+        common.enable_buttons()
+    End Sub
+
+    Private Sub Button18_Click(sender As Object, e As EventArgs) Handles Button18.Click
+        System.Diagnostics.Process.Start(AccountingLinkMain.url_wiki_manual)
+    End Sub
+
     Public Sub clear_all()
 
         ' today is a String, so Now is formatted with the current culture and then parsed back
