@@ -174,7 +174,7 @@ Partial Public Class AccountingLinkMain
 
     ''' <summary>
     ''' Stores each option checkbox per company and updates the controls that depend on it. Only the
-    ''' six checkboxes in the Handles clause raise this handler.
+    ''' checkboxes in the Handles clause raise this handler.
     ''' </summary>
     Private Sub SettingsCheckedChanged(sender As Object, e As EventArgs) Handles cb_categoryTracking.CheckedChanged, cb_load_dependents.CheckedChanged, cb_flagondup.CheckedChanged, cb_departmentTracking.CheckedChanged, cb_businessGroupTracking.CheckedChanged, cb_allow_2011.CheckedChanged, cb_employees.CheckedChanged, cb_invoices.CheckedChanged, cb_payments.CheckedChanged, cb_sup_inv.CheckedChanged, cb_con_inv.CheckedChanged, cb_contractors.CheckedChanged, cb_inventory.CheckedChanged
 

@@ -1,1 +1,2 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+<Assembly: TestCaseOrderer("QBenterprise.Tests.ByName", "QBenterprise.Tests")>

@@ -58,7 +58,7 @@ Public Module TheProgram
                              End Try
                          End Sub)
         If Not done.Wait(TimeSpan.FromMinutes(5)) Then Throw New TimeoutException("The program did not finish the step.")
-        If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
+        If failure IsNot Nothing Then Throw New Exception(failure.ToString(), failure)
     End Sub
 
     Public Function Run(Of T)(f As Func(Of T)) As T
@@ -73,6 +73,17 @@ Public Module TheProgram
         Run(action)
         Return String.Join(vbLf, Messages.Skip(before))
     End Function
+
+    ''' <summary>
+    ''' Runs the main window's start-up (its Load) again, from the state a new window starts in, as
+    ''' the next start of the program would.
+    ''' </summary>
+    Public Sub Restart()
+        Window.xmlRequests.Clear()
+        Window.v11TranslateCommands.Clear()
+        Window.DataTab.TabPages.Insert(4, DirectCast(Window.GetType().GetField("TempTab", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Window), TabPage))
+        Raise(Window, "QBMain_Load", Window, EventArgs.Empty)
+    End Sub
 
     Private Sub Answer(sender As Object, e As EventArgs)
         If answering Then Return

@@ -1,0 +1,95 @@
+Partial Public Class ProgramTests
+    <Fact>
+    Public Sub Job06_LoadShowsEachTickedTypeWithItsQuickBooksRequest()
+        TheProgram.Start()
+        TheProgram.Run(Sub() LoadData(AllTypes()))
+        Dim requests As New Dictionary(Of String, String) From {
+            {"Client", "<CustomerAdd>"}, {"Supplier", "<VendorAdd>"}, {"Contractor", "<VendorAdd>"}, {"Employee", "<EmployeeAdd>"},
+            {"Invoice", "<InvoiceAdd>"}, {"Payment", "<ReceivePaymentAdd>"}, {"Supplier Invoice", "<BillAdd>"},
+            {"Supplier Credit", "<BillAdd>"}, {"Contractor Invoice", "<BillAdd>"}, {"Inventory", "<JournalEntryAdd>"}}
+        For Each request In requests
+            Dim loaded = TheProgram.Run(Function() RowsOf(request.Key).Select(Function(r) Xml(r)).ToList())
+            Assert.NotEmpty(loaded)
+            Assert.Contains(loaded, Function(x) x.Contains(request.Value))
+        Next
+        Assert.Contains("<RefNumber>1001</RefNumber>", TheProgram.Run(Function() Xml(Rows().First(Function(r) CStr(r.Cells(4).Value) = "1001"))))
+        Assert.Contains("<CreditMemoAdd>", TheProgram.Run(Function() Xml(Rows().First(Function(r) CStr(r.Cells(4).Value) = "1003"))))
+        Assert.Equal("Yes", TheProgram.Run(Function() Window.Data_Exists))
+    End Sub
+
+    <Fact>
+    Public Sub Job07_SearchFindsInvoicesByNumberListRangeAndDate()
+        TheProgram.Start()
+        Dim search = Function(item As String, text As String) As String()
+                         Return TheProgram.Run(Function()
+                                                   Press(Window.btn_search_data)
+                                                   Forms.Search_Data.cb_search.SelectedItem = item
+                                                   Forms.Search_Data.txt_search.Text = text
+                                                   Forms.Search_Data.dtp_date1.Value = New Date(2024, 2, 1)
+                                                   Forms.Search_Data.dtp_date2.Value = New Date(2024, 3, 11)
+                                                   Forms.Search_Data.Button3.PerformClick()
+                                                   Return RowsOf("Invoice").Concat(RowsOf("Credit")).Select(Function(r) CStr(r.Cells(4).Value)).OrderBy(Function(n) n).ToArray()
+                                               End Function)
+                     End Function
+        Assert.Equal({"1002"}, search("Invoice by Number", "1002"))
+        Assert.Equal({"1001", "1003"}, search("Invoice by Number", "1001|1003"))
+        Assert.Equal({"1001", "1002", "1003"}, search("Invoice by Number", "1001-1003"))
+        Assert.Equal({"1000", "1001", "1002"}, search("Invoice by Date Range", ""))
+        Assert.Equal("Yes", TheProgram.Run(Function() Window.Data_Exists))
+    End Sub
+
+    <Fact>
+    Public Sub Job08_ViewDataShowsOneTypeSelectsRowsAndShowsARowsData()
+        TheProgram.Start()
+        TheProgram.Run(Sub()
+                           LoadData(Window.cb_clients, Window.cb_invoices)
+                           Window.DataTab.SelectedTab = Window.tabViewData
+                           Window.rb_vd_invoices.Checked = True
+                       End Sub)
+        Assert.All(TheProgram.Run(Function() Rows().Where(Function(r) r.Visible).Select(Function(r) CStr(r.Cells(0).Value)).ToList()), Sub(t) Assert.Contains(t, {"Invoice", "Credit"}))
+        Assert.Contains(TheProgram.Run(Function() RowsOf("Client")), Function(r) Not r.Visible)
+        TheProgram.Run(Sub() Window.btn_toggle_select.PerformClick())
+        Assert.All(TheProgram.Run(Function() RowsOf("Invoice").Select(Function(r) r.Cells(2).Value).ToList()), Sub(v) Assert.False(CBool(v)))
+        TheProgram.Run(Sub()
+                           Window.rb_vd_all.Checked = True
+                           Dim client = RowsOf("Client").First()
+                           client.Cells(3).Value = True
+                           Window.Button15.PerformClick()
+                           Raise(Window.dgv_view_data, "OnCellMouseDown", New DataGridViewCellMouseEventArgs(1, client.Index, 1, 1, New MouseEventArgs(MouseButtons.Right, 1, 1, 1, 0)))
+                           Window.ShowXMLFromTalreVoToolStripMenuItem1.PerformClick()
+                       End Sub)
+        Assert.True(TheProgram.Run(Function() CBool(RowsOf("Client").First().Cells(2).Value)))
+        Assert.Contains("AccRecContactName", TheProgram.Run(Function() Forms.ViewData.TextBox1.Text))
+        TheProgram.Run(Sub() Forms.ViewData.Close())
+    End Sub
+
+    <Fact>
+    Public Sub Job09_PostSendsTheTickedRowsToQuickBooksAndFlagsThem()
+        TheProgram.Start()
+        TheProgram.Run(Sub()
+                           Window.txt_sales.Text = "talreVo Sales Default"
+                           Window.txt_purchase.Text = "talreVo Purchase Default"
+                           LoadData(AllTypes())
+                           Press(Window.btn_post_data)
+                       End Sub)
+        Assert.Contains("Acme Constructions Pty Ltd", CompanyRefs("Customer"))
+        Assert.Contains("Sparky Wholesale Pty Ltd", CompanyRefs("Vendor"))
+        Assert.Contains("Alice Nguyen", CompanyRefs("Employee"))
+        Assert.Contains("1001", CompanyRefs("Invoice"))
+        Assert.Contains("1003", CompanyRefs("CreditMemo"))
+        Assert.Contains("SW-88812", CompanyRefs("Bill"))
+        Assert.Contains("JS-0042", CompanyRefs("Bill"))
+        Assert.Contains("IJ000001", CompanyRefs("JournalEntry"))
+        ' The payment of invoice 1001 is applied to it and tagged with its talreVo number.
+        Dim invoice = Company().Descendants("InvoiceRet").First(Function(i) CStr(i.Element("RefNumber")) = "1001")
+        Assert.Equal(0D, CDec(invoice.Element("BalanceRemaining").Value))
+        Assert.Contains(Company().Descendants("ReceivePaymentRet"), Function(p) p.Descendants("DataExtValue").Any(Function(v) v.Value = "2001"))
+        ' Flagged in talreVo: the next load no longer lists them; the failures stay.
+        TheProgram.Run(Sub() LoadData(AllTypes()))
+        Dim left = TheProgram.Run(Function() Rows().Select(Function(r) CStr(r.Cells(4).Value)).ToList())
+        Assert.DoesNotContain("1001", left)
+        Assert.DoesNotContain("2001", left)
+        Assert.DoesNotContain("SW-88812", left)
+        Assert.Contains("1007", left)
+    End Sub
+End Class
