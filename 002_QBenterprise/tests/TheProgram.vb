@@ -19,6 +19,11 @@ Public Module TheProgram
 
     Private Class TestStart
         Inherits Global.QBenterprise.My.MyApplication
+        Public Sub New()
+            ' One test process runs one program; no other instance to hand over to.
+            IsSingleInstance = False
+        End Sub
+
         Protected Overrides Sub OnCreateMainForm()
             MyBase.OnCreateMainForm()
             Window = DirectCast(MainForm, Global.QBenterprise.AccountingLinkMain)
