@@ -2,6 +2,7 @@
 # README command (b): start the program, with the stand-ins from stubs/ it needs.
 set -e
 cd "$(dirname "$0")/.."
+bash tools/printer.sh
 bash tools/server.sh
 dotnet build 002_QBenterprise/src
 company="${XDG_CONFIG_HOME:-$HOME/.config}/QuickBooks/company.xml"

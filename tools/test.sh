@@ -4,7 +4,7 @@ set -e
 cd "$(dirname "$0")/.."
 SUDO=; [ "$(id -u)" = 0 ] || SUDO=sudo
 need=
-for p in mono-complete xvfb xauth ca-certificates-mono openssl x11-utils xdg-utils; do
+for p in mono-complete xvfb xauth ca-certificates-mono openssl x11-utils cups printer-driver-cups-pdf; do
     dpkg -s "$p" >/dev/null 2>&1 || need="$need $p"
 done
 if [ -n "$need" ]; then
@@ -15,12 +15,16 @@ dotnet build QBenterprise.sln
 
 # The tests run the program against the stand-ins: a fresh talreVo server, a fresh QuickBooks
 # company, and settings, desktop and opened files in a folder of their own.
+bash tools/printer.sh
 bash tools/server.sh --fresh
 trap 'bash tools/server.sh stop' EXIT
 work="$(mktemp -d)"
 mkdir -p "$work/config/QuickBooks" "$work/Desktop"
 cp stubs/QBXMLRP2/sampleCompany.xml "$work/config/QuickBooks/company.xml"
+# The help pages the program opens, as test doubles on PATH (see tests/fakes/page).
+mkdir -p "$work/pages/http:/help.talrevo.co"
+for page in '?p=56' '?p=56#setup'; do cp 002_QBenterprise/tests/fakes/page "$work/pages/http:/help.talrevo.co/$page"; done
 export XDG_CONFIG_HOME="$work/config" XDG_DESKTOP_DIR="$work/Desktop" TEST_OPENED="$work/opened.txt"
-export MONO_IOMAP=all LANG=en_US.UTF-8 PATH="$PWD/002_QBenterprise/tests/fakes:$PATH"
+export MONO_IOMAP=all LANG=en_US.UTF-8 PATH="$PWD/002_QBenterprise/tests/fakes:$work/pages:$PATH"
 unset DISPLAY
 xvfb-run -a dotnet test QBenterprise.sln --no-build

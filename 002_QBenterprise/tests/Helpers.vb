@@ -53,9 +53,18 @@ Public Module Helpers
         target.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, args)
     End Sub
 
-    Public Function Opened() As String
+    ''' <summary>What the program asked the desktop to open, once at least count things were opened.</summary>
+    Public Function Opened(Optional count As Integer = 0) As String
         Dim list As String = Environment.GetEnvironmentVariable("TEST_OPENED")
+        For wait = 1 To 50
+            If File.Exists(list) AndAlso File.ReadAllLines(list).Length >= count Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
         Return If(File.Exists(list), File.ReadAllText(list), "")
+    End Function
+
+    Public Function OpenedCount() As Integer
+        Return Opened().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length
     End Function
 End Module
 

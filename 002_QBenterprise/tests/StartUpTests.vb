@@ -2,7 +2,7 @@
 Partial Public Class ProgramTests
     <Fact>
     Public Sub Job01_FirstRunSetsUpAndOpensTheMainWindow()
-        TheProgram.Start("localhost", "demo", "demo123")
+        TheProgram.Start()
         Dim saved As String = Settings()
         Assert.Contains("[HOSTS]" & vbLf & "0 = localhost", saved.Replace(vbCr, ""))
         Assert.Contains("[USERNAMES]" & vbLf & "0 = demo", saved.Replace(vbCr, ""))

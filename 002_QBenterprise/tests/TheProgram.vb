@@ -22,6 +22,10 @@ Public Module TheProgram
         Public Sub New()
             ' One test process runs one program; no other instance to hand over to.
             IsSingleInstance = False
+            ' Started from its own folder, a program's base directory ends with a separator; the
+            ' test host's does not, and the program takes its folder from it.
+            Dim setup = GetType(AppDomain).GetProperty("SetupInformationNoCopy", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(AppDomain.CurrentDomain)
+            If Not AppDomain.CurrentDomain.BaseDirectory.EndsWith("/") Then DirectCast(setup, AppDomainSetup).ApplicationBase = AppDomain.CurrentDomain.BaseDirectory & "/"
         End Sub
 
         Protected Overrides Sub OnCreateMainForm()
@@ -34,11 +38,14 @@ Public Module TheProgram
         End Sub
     End Class
 
-    ''' <summary>Starts the program (once) and waits for its main window.</summary>
-    Public Sub Start(ParamArray firstRunInputs() As String)
+    ''' <summary>
+    ''' Starts the program (once) and waits for its main window. The first run's setup wizard is
+    ''' answered with host localhost and the talreVo stand-in's user demo.
+    ''' </summary>
+    Public Sub Start()
         If Not started Then
             started = True
-            For Each reply In firstRunInputs
+            For Each reply In {"localhost", "demo", "demo123"}
                 Inputs.Enqueue(reply)
             Next
             Dim ui As New Thread(Sub() Call New TestStart().Run(New String() {}))
@@ -62,7 +69,7 @@ Public Module TheProgram
                                  done.Set()
                              End Try
                          End Sub)
-        If Not done.Wait(TimeSpan.FromMinutes(5)) Then Throw New TimeoutException("The program did not finish the step.")
+        If Not done.Wait(TimeSpan.FromMinutes(2)) Then Throw New TimeoutException("The program did not finish the step. Open: " & String.Join(", ", Application.OpenForms.Cast(Of Form)().Select(Function(f) f.GetType().Name & "(" & f.Text & ")")) & " Messages: " & String.Join(" | ", Messages.Skip(Math.Max(0, Messages.Count - 3))))
         If failure IsNot Nothing Then Throw New Exception(failure.ToString(), failure)
     End Sub
 
@@ -103,7 +110,7 @@ Public Module TheProgram
                     Dim wanted As String = If(Answers.Count > 0, Answers.Dequeue(), "")
                     Dim button = If(buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = wanted), buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = "OK" Or b.Text.Replace("&", "") = "Yes"))
                     If button IsNot Nothing Then button.PerformClick() Else f.Close()
-                ElseIf f.GetType().Namespace <> "QBenterprise" And AllControls(f).OfType(Of TextBox)().Any() Then
+                ElseIf f.GetType().Namespace <> "QBenterprise" And AllControls(f).OfType(Of TextBox)().Any() And buttons.Any(Function(b) b.Text = "OK") And buttons.Any(Function(b) b.Text = "Cancel") Then
                     If Inputs.Count > 0 Then
                         AllControls(f).OfType(Of TextBox)().First().Text = Inputs.Dequeue()
                         buttons.First(Function(b) b.Text.Replace("&", "") = "OK").PerformClick()
