@@ -31,6 +31,9 @@ Partial Public Class AccountingLinkMain
 
         Call uncheckallsearch()
 
+        ' The QuickBooks terms are read in every country mode, so that get_terms finds the terms
+        ' QuickBooks already has instead of adding them again.
+        Call Search_Data.get_all_QB_terms()
         If QBHostInfo.CountryMode = "AU" Then
             'check if QB items have been injected
             HOLD = "false"
@@ -45,7 +48,6 @@ Partial Public Class AccountingLinkMain
             End Try
 
 
-            Call Search_Data.get_all_QB_terms()
             common.write_debug("talreVo / QB Connection Test for Items :" & HOLD.ToString)
 
             Try

@@ -121,7 +121,12 @@ Partial Public Class AccountingLinkMain
                                 XML = common.generateQBXML(Of QBXMLSupplier)(vendor_details, "VendorAdd")
                             End If
                             Dim ret As String = getQBReply(XML, False)
-                            common.writeLogToTalreVo(RecordNumber, RecordType, "Exported", 1, "")
+                            Dim qberr As QBErrorInfo = getQBError(If(vendor_data.Exists, "VendorModRs", "VendorAddRs"), ret)
+                            If qberr.isError Then
+                                common.writeLogToTalreVo(RecordNumber, RecordType, "Not Exported into QuickBooks : " & qberr.statusMessage, 3, "")
+                            Else
+                                common.writeLogToTalreVo(RecordNumber, RecordType, "Exported", 1, "")
+                            End If
                             If debug = True Then common.write_debug("SQL Connection #8 Closed")
                             If cb_testmode.Checked = True Then
                                 Skip_Divider = False

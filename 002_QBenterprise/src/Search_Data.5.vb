@@ -13,8 +13,8 @@ Partial Public Class Search_Data
     ''' <summary>
     ''' type must be "datedriven" or "standard". Date-driven uses days for both DayOfMonthDue and
     ''' DueNextMonthDays; days "15" gives "15 EOM" due on the 15th. Standard gives "Net " &amp;
-    ''' days. Returns the new name on success and "" when a status message comes back or an
-    ''' IResponse node reports a negative statusCode.
+    ''' days. Returns the new name on success and "" when QuickBooks reports an error for the add
+    ''' or a negative statusCode.
     ''' </summary>
     Function addtermtoQB(ByVal type As String, ByVal days As String)
         Dim QBTermsxmlRs As String = ""
@@ -58,17 +58,18 @@ Partial Public Class Search_Data
             Dim QBReply As String = AccountingLinkMain.getQBReply(QBTermsxmlRs, False)
 
             Dim QBErr As QBErrorInfo = New QBErrorInfo
-            QBErr = AccountingLinkMain.getQBError("DateDrivenTermsRs", QBReply)
+            Dim replyName As String = If(type = "datedriven", "DateDrivenTermsAddRs", "StandardTermsAddRs")
+            QBErr = AccountingLinkMain.getQBError(replyName, QBReply)
 
             ' Returning "" here keeps get_terms from caching a term that was not created.
-            If QBErr.statusMessage <> "" Then
+            If QBErr.isError Then
                 common.writeLogToTalreVo("", "Error", QBErr.statusMessage, 0, "")
                 Return ""
             Else
                 Dim txmlDoc As New XmlDocument
                 txmlDoc.LoadXml(QBReply)
                 Dim nlist As XmlNodeList
-                nlist = txmlDoc.GetElementsByTagName("IResponse")
+                nlist = txmlDoc.GetElementsByTagName(replyName)
 
                 Dim node As XmlAttributeCollection
                 Dim strStatusCode As String, strStatusSeverity As String, strStatusMessage As String
@@ -79,7 +80,7 @@ Partial Public Class Search_Data
                     strStatusCode = node.GetNamedItem("statusCode").Value
                     strStatusSeverity = node.GetNamedItem("statusSeverity").Value
                     strStatusMessage = node.GetNamedItem("statusMessage").Value
-                    ' The first IResponse node decides the result. If there is none, or after the
+                    ' The first reply node decides the result. If there is none, or after the
                     ' message box in the catch, execution reaches the final Return name.
                     If Convert.ToInt32(strStatusCode) >= 0 Then
                         Return name

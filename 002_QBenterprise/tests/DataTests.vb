@@ -92,4 +92,26 @@ Partial Public Class ProgramTests
         Assert.DoesNotContain("SW-88812", left)
         Assert.Contains("1007", left)
     End Sub
+
+    <Fact>
+    Public Sub Job09b_PostReportsAClientUpdateThatQuickBooksRefuses()
+        TheProgram.Start()
+        ' The client is in QuickBooks (posted once), so posting it again sends an update; this one
+        ' names a customer type QuickBooks does not have.
+        Dim history As String = TheProgram.Run(Function()
+                                                   LoadData(Window.cb_clients)
+                                                   Press(Window.btn_post_data)
+                                                   Press(Window.btn_search_data)
+                                                   Forms.Search_Data.cb_search.SelectedItem = "Client by Name"
+                                                   Forms.Search_Data.txt_search.Text = "Bayside Cafe"
+                                                   Forms.Search_Data.rb_exact.Checked = True
+                                                   Forms.Search_Data.Button3.PerformClick()
+                                                   DirectCast(RowsOf("Client").Single().Cells(7).Value, Global.QBenterprise.QBXMLClient).CustomerTypeRef = New Global.QBenterprise.QBXMLListType With {.FullName = "No Such Type"}
+                                                   Dim before As Integer = Window.txt_history.TextLength
+                                                   Press(Window.btn_post_data)
+                                                   Return Window.txt_history.Text.Substring(before)
+                                               End Function)
+        Assert.Contains("Not Exported into QuickBooks", history)
+        Assert.DoesNotContain("Exported into QuickBooks" & vbCrLf, history.Replace("Not Exported into QuickBooks", ""))
+    End Sub
 End Class

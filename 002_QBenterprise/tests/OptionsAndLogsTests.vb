@@ -13,7 +13,7 @@ Partial Public Class ProgramTests
         Assert.Contains("cb_invoice_orderNumber = True", Settings())
         TheProgram.Run(Sub() LoadData(Window.cb_invoices))
         ' The order number, placed tenth, ends the description.
-        Assert.EndsWith("PO-7781", TheProgram.Run(Function() CStr(Rows().First(Function(r) CStr(r.Cells(4).Value) = "1001").Cells(1).Value)).Trim())
+        Assert.EndsWith("PO-7795", TheProgram.Run(Function() CStr(Rows().First(Function(r) CStr(r.Cells(4).Value) = "1007").Cells(1).Value)).Trim())
     End Sub
 
     <Fact>

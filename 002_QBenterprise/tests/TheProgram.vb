@@ -93,6 +93,7 @@ Public Module TheProgram
     Public Sub Restart()
         Window.xmlRequests.Clear()
         Window.v11TranslateCommands.Clear()
+        Window.QBHostInfo = New Global.QBenterprise.QBHostInfo
         Window.DataTab.TabPages.Insert(4, DirectCast(Window.GetType().GetField("TempTab", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Window), TabPage))
         Raise(Window, "QBMain_Load", Window, EventArgs.Empty)
     End Sub
