@@ -10,7 +10,8 @@ if [ ! -f "$company" ]; then
     mkdir -p "$(dirname "$company")"
     cp stubs/QBXMLRP2/sampleCompany.xml "$company"
 fi
-export MONO_IOMAP=all LANG=en_US.UTF-8 PATH="$PWD/stubs/notepad:$PATH"
+bash tools/helppages.sh .run/pages
+export MONO_IOMAP=all LANG=en_US.UTF-8 PATH="$PWD/stubs/notepad:$PWD/.run/pages:$PATH"
 cd 002_QBenterprise/src/bin/Debug/net48
 if [ -n "$DISPLAY" ]; then
     exec mono QBenterprise.exe

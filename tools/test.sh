@@ -21,9 +21,7 @@ trap 'bash tools/server.sh stop' EXIT
 work="$(mktemp -d)"
 mkdir -p "$work/config/QuickBooks" "$work/Desktop"
 cp stubs/QBXMLRP2/sampleCompany.xml "$work/config/QuickBooks/company.xml"
-# The help pages the program opens, as test doubles on PATH (see tests/fakes/page).
-mkdir -p "$work/pages/http:/help.talrevo.co"
-for page in '?p=56' '?p=56#setup'; do cp 002_QBenterprise/tests/fakes/page "$work/pages/http:/help.talrevo.co/$page"; done
+bash tools/helppages.sh "$work/pages"
 export XDG_CONFIG_HOME="$work/config" XDG_DESKTOP_DIR="$work/Desktop" TEST_OPENED="$work/opened.txt"
 export MONO_IOMAP=all LANG=en_US.UTF-8 PATH="$PWD/002_QBenterprise/tests/fakes:$work/pages:$PATH"
 unset DISPLAY

@@ -93,7 +93,7 @@ Partial Public Class ProgramTests
                            Forms.Search_Data.Button19.PerformClick()
                        End Sub)
         Dim pages = Opened(before + 3).Split(vbLf)
-        Assert.Equal(2, pages.Count(Function(l) l = "opened http://help.talrevo.co/?p=56"))
-        Assert.Equal(1, pages.Count(Function(l) l = "opened http://help.talrevo.co/?p=56#setup"))
+        Assert.Equal(2, pages.Count(Function(l) l = "xdg-open " & Window.url_wiki_manual))
+        Assert.Equal(1, pages.Count(Function(l) l = "xdg-open http://help.talrevo.co/?p=56#setup"))
     End Sub
 End Class
