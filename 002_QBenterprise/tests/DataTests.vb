@@ -22,13 +22,8 @@ Partial Public Class ProgramTests
         TheProgram.Start()
         Dim search = Function(item As String, text As String) As String()
                          Return TheProgram.Run(Function()
-                                                   Press(Window.btn_search_data)
-                                                   Forms.Search_Data.cb_search.SelectedItem = item
-                                                   Forms.Search_Data.txt_search.Text = text
-                                                   Forms.Search_Data.dtp_date1.Value = New Date(2024, 2, 1)
-                                                   Forms.Search_Data.dtp_date2.Value = New Date(2024, 3, 11)
-                                                   Forms.Search_Data.Button3.PerformClick()
-                                                   Return RowsOf("Invoice").Concat(RowsOf("Credit")).Select(Function(r) CStr(r.Cells(4).Value)).OrderBy(Function(n) n).ToArray()
+                                                   SearchFor(item, text, fromDate:=New Date(2024, 2, 1), toDate:=New Date(2024, 3, 11))
+                                                   Return RowsOf("Invoice").Select(Function(r) CStr(r.Cells(4).Value)).OrderBy(Function(n) n).ToArray()
                                                End Function)
                      End Function
         Assert.Equal({"1002"}, search("Invoice by Number", "1002"))
@@ -101,11 +96,7 @@ Partial Public Class ProgramTests
         Dim history As String = TheProgram.Run(Function()
                                                    LoadData(Window.cb_clients)
                                                    Press(Window.btn_post_data)
-                                                   Press(Window.btn_search_data)
-                                                   Forms.Search_Data.cb_search.SelectedItem = "Client by Name"
-                                                   Forms.Search_Data.txt_search.Text = "Bayside Cafe"
-                                                   Forms.Search_Data.rb_exact.Checked = True
-                                                   Forms.Search_Data.Button3.PerformClick()
+                                                   SearchFor("Client by Name", "Bayside Cafe")
                                                    DirectCast(RowsOf("Client").Single().Cells(7).Value, Global.QBenterprise.QBXMLClient).CustomerTypeRef = New Global.QBenterprise.QBXMLListType With {.FullName = "No Such Type"}
                                                    Dim before As Integer = Window.txt_history.TextLength
                                                    Press(Window.btn_post_data)

@@ -73,6 +73,19 @@ Public Module ProgramParts
     Public ReadOnly Program As New Global.QBenterprise.Common
 End Module
 
+Public Module Choosing
+    ''' <summary>An answer for TheProgram.OnDialog: picks the file at path in a file dialog.</summary>
+    Public Function ChoosingFile(path As String) As Func(Of Form, Boolean)
+        Return Function(f As Form)
+                   Dim name = AllControls(f).OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+                   If name Is Nothing Then Return False
+                   name.Text = path
+                   AllControls(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
+                   Return True
+               End Function
+    End Function
+End Module
+
 Public Module Clicking
     ''' <summary>Brings the control's tab forward, as a user would, and clicks it.</summary>
     Public Sub Press(button As Button)
@@ -83,6 +96,20 @@ Public Module Clicking
         End While
         Assert.True(button.Enabled, button.Name & " is disabled")
         button.PerformClick()
+    End Sub
+End Module
+
+Friend Module Searching
+    ''' <summary>Searches through the Search window, as a user would (on the UI thread).</summary>
+    Public Sub SearchFor(item As String, text As String, Optional options As String = "rb_exact", Optional fromDate As Date = Nothing, Optional toDate As Date = Nothing)
+        Press(Window.btn_search_data)
+        Dim search = Forms.Search_Data
+        search.cb_search.SelectedItem = item
+        search.txt_search.Text = text
+        DirectCast(search.gb_searchOptions.Controls(options), RadioButton).Checked = True
+        If fromDate <> Nothing Then search.dtp_date1.Value = fromDate
+        If toDate <> Nothing Then search.dtp_date2.Value = toDate
+        search.Button3.PerformClick()
     End Sub
 End Module
 

@@ -14,13 +14,7 @@ Partial Public Class ProgramTests
             file.Element("SalesTaxCode").Add(New XElement("SalesTaxCodeRet", New XElement("ListID", "AU-" & code), New XElement("EditSequence", "1"), New XElement("Name", code), New XElement("IsActive", "true")))
         Next
         file.Save(auCompany)
-        TheProgram.OnDialog = Function(f As Form)
-                                  Dim name = AllControls(f).OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-                                  If name Is Nothing Then Return False
-                                  name.Text = auCompany
-                                  AllControls(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
-                                  Return True
-                              End Function
+        TheProgram.OnDialog = ChoosingFile(auCompany)
         TheProgram.Run(Sub() Press(Window.Button11))
         TheProgram.OnDialog = Nothing
         Assert.Equal(auCompany, TheProgram.Run(Function() Window.txt_location_of_data_file.Text))

@@ -39,13 +39,7 @@ Partial Public Class ProgramTests
         TheProgram.Run(Sub() Window.Button5.PerformClick())
         Assert.True(TheProgram.Run(Function() Window.txt_history.Visible And Window.TextBox1.Text = ""))
         ' A past log chosen in the file dialog, then previewed for printing.
-        TheProgram.OnDialog = Function(f As Form)
-                                  Dim name = AllControls(f).OfType(Of ComboBox)().FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
-                                  If name Is Nothing Then Return False
-                                  name.Text = today
-                                  AllControls(f).OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open").PerformClick()
-                                  Return True
-                              End Function
+        TheProgram.OnDialog = ChoosingFile(today)
         TheProgram.Run(Sub() Window.btn_pastLogs.PerformClick())
         TheProgram.OnDialog = Nothing
         Assert.Contains("QuickBooks Accounting Link Started", TheProgram.Run(Function() Window.txt_history.Text))

@@ -43,21 +43,17 @@ Partial Public Class ProgramTests
     <Fact>
     Public Sub CheckSearchByNameIsExactContainsStartsOrEnds()
         TheProgram.Start()
-        Dim search = Function(text As String, options As RadioButton) As String()
+        Dim search = Function(text As String, options As String) As String()
                          Return TheProgram.Run(Function()
-                                                   Press(Window.btn_search_data)
-                                                   Forms.Search_Data.cb_search.SelectedItem = "Client by Name"
-                                                   Forms.Search_Data.txt_search.Text = text
-                                                   options.Checked = True
-                                                   Forms.Search_Data.Button3.PerformClick()
+                                                   SearchFor("Client by Name", text, options)
                                                    Return RowsOf("Client").Select(Function(r) CStr(r.Cells(4).Value)).OrderBy(Function(n) n).ToArray()
                                                End Function)
                      End Function
-        Assert.Equal({"2"}, search("Bayside Cafe", TheProgram.Run(Function() Forms.Search_Data.rb_exact)))
-        Assert.Empty(search("Bayside", TheProgram.Run(Function() Forms.Search_Data.rb_exact)))
-        Assert.Equal({"1", "5"}, search("ons", TheProgram.Run(Function() Forms.Search_Data.rb_contains)))
-        Assert.Equal({"2"}, search("bay", TheProgram.Run(Function() Forms.Search_Data.rb_startsWith)))
-        Assert.Equal({"5"}, search("Plumbing", TheProgram.Run(Function() Forms.Search_Data.rb_endWith)))
+        Assert.Equal({"2"}, search("Bayside Cafe", "rb_exact"))
+        Assert.Empty(search("Bayside", "rb_exact"))
+        Assert.Equal({"1", "5"}, search("ons", "rb_contains"))
+        Assert.Equal({"2"}, search("bay", "rb_startsWith"))
+        Assert.Equal({"5"}, search("Plumbing", "rb_endWith"))
     End Sub
 
     <Fact>
