@@ -343,6 +343,22 @@ Partial Public Class AccountingLinkMain
 
         count_datagrid(False)
 
+        show_loaded_counts()
+
+        If stopme = True Then
+            Call clear_grid()
+        End If
+
+        common.enable_buttons()
+        hide_loading_panel()
+
+
+    End Sub
+    ''' <summary>
+    ''' Takes the counts of what was just loaded or found as the counts to post, shows them and
+    ''' leaves Post ready.
+    ''' </summary>
+    Public Sub show_loaded_counts()
         client_count = xml_client_count
         supplier_count = xml_supplier_count + xml_contractor_count
         employee_count = xml_employee_count
@@ -365,15 +381,6 @@ Partial Public Class AccountingLinkMain
         Data_Exists = "Yes"
 
         btn_post_data.Enabled = True
-
-        If stopme = True Then
-            Call clear_grid()
-        End If
-
-        common.enable_buttons()
-        hide_loading_panel()
-
-
     End Sub
     Private Sub ShowXMLFromTalreVoToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowXMLFromTalreVoToolStripMenuItem1.Click
 

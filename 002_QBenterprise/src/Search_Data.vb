@@ -418,26 +418,7 @@ Partial Public Class Search_Data
             Dim byNumber As Boolean = item.EndsWith("by Number")
             common.get_xml_from_talreVo(type, txt_search.Text, True, isMultiple:=byNumber And txt_search.Text.Contains("|"), isRange:=byNumber And txt_search.Text.Contains("-"))
         End If
-        With AccountingLinkMain
-            .client_count = .xml_client_count
-            .supplier_count = .xml_supplier_count + .xml_contractor_count
-            .employee_count = .xml_employee_count
-            .invoice_count = .xml_invoices_count
-            .payment_count = .xml_payments_count
-            .supplierInv_count = .xml_supinv_count
-            .contractorInv_count = .xml_coninv_count
-            .inventory_count = .xml_journal_count
-            .lbl_clients_loaded.Text = .client_count
-            .lbl_sup_loaded.Text = .supplier_count
-            .lbl_emp_loaded.Text = .employee_count
-            .lbl_inv_loaded.Text = .invoice_count
-            .lbl_invpay_loaded.Text = .payment_count
-            .lbl_supinv_loaded.Text = .supplierInv_count
-            .lbl_coninv_loaded.Text = .contractorInv_count
-            .lbl_inventory_loaded.Text = .inventory_count
-            .Data_Exists = "Yes"
-            .btn_post_data.Enabled = True
-        End With
+        AccountingLinkMain.show_loaded_counts()
         common.enable_buttons()
     End Sub
 
