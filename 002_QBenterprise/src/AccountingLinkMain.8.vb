@@ -207,6 +207,17 @@ Partial Public Class AccountingLinkMain
         common.writeLogToTalreVo("", "Events", "Link Started - Program path : " & path, 9, "")
         common.writeLogToTalreVo("", "Events", "Version: " & LargeRevision & "." & SmallRevision, 9, "")
 
+        If parsedData("HOSTS").Count > 1 Then
+            isMultiHost = True
+            common.fillMultiHostDropdown()
+            cb_hosts.Visible = True
+            lbl_talrevo_host_address.Visible = False
+        End If
+        If Not isMultiHost Then
+            cb_hosts.Visible = False
+            lbl_talrevo_host_address.Visible = True
+            lbl_talrevo_host_address.Text = parsedData("HOSTS")("0")
+        End If
         'Call the function to Read the Setting File and Fill the Control Values with those Settings
         read_talrevo_QB_settings(True, True, False)
 
@@ -225,17 +236,6 @@ Partial Public Class AccountingLinkMain
 
         company_ID = common.get_company_id()
 
-        If parsedData("HOSTS").Count > 1 Then
-            isMultiHost = True
-            common.fillMultiHostDropdown()
-            cb_hosts.Visible = True
-            lbl_talrevo_host_address.Visible = False
-        End If
-        If Not isMultiHost Then
-            cb_hosts.Visible = False
-            lbl_talrevo_host_address.Visible = True
-            lbl_talrevo_host_address.Text = parsedData("HOSTS")("0")
-        End If
         'Set the Company Number
         'If tempSelectedCompany Is Void it means we are NOT running setup wizard so we need to look at the ini File
         If tempSelectedCompany <> "" Then

@@ -20,6 +20,12 @@ Partial Public Class ProgramTests
         Assert.Equal("single", TheProgram.Run(Function() Window.txt_talrevo_username.Text))
         Assert.False(TheProgram.Run(Function() Window.cb_talrevo_company.Enabled))
         Assert.Equal("Harbour Electrical Pty Ltd", TheProgram.Run(Function() Window.lbl_talrevo_company_name.Text))
+        ' The next start, with the second host chosen, logs in with that host's user from the first
+        ' call on (one company listed) and keeps its login saved.
+        TheProgram.Run(Sub() Restart())
+        Assert.Equal("single", TheProgram.Run(Function() Window.txt_talrevo_username.Text))
+        Assert.False(TheProgram.Run(Function() Window.cb_talrevo_company.Enabled))
+        Assert.Equal("single", TheProgram.Run(Function() CStr(Program.iniLoad("USERNAMES", "1"))))
         TheProgram.Run(Sub()
                            Window.cb_hosts.SelectedIndex = 0
                            Window.cb_talrevo_company.SelectedIndex = 0

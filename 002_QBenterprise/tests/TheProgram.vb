@@ -94,6 +94,7 @@ Public Module TheProgram
         Window.xmlRequests.Clear()
         Window.v11TranslateCommands.Clear()
         Window.QBHostInfo = New Global.QBenterprise.QBHostInfo
+        Window.isMultiHost = False
         Window.DataTab.TabPages.Insert(4, DirectCast(Window.GetType().GetField("TempTab", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Window), TabPage))
         Raise(Window, "QBMain_Load", Window, EventArgs.Empty)
     End Sub
