@@ -412,12 +412,14 @@ Partial Public Class Search_Data
         AccountingLinkMain.employeeIDs.Clear()
         AccountingLinkMain.supplierIDs.Clear()
         AccountingLinkMain.contractorIDs.Clear()
+        get_all_QB_terms()
         If item.EndsWith("by Date Range") Then
             common.get_xml_from_talreVo(type, "", False, True, dtp_date1.Value.ToString("yyyy-MM-dd"), dtp_date2.Value.ToString("yyyy-MM-dd"))
         Else
             Dim byNumber As Boolean = item.EndsWith("by Number")
             common.get_xml_from_talreVo(type, txt_search.Text, True, isMultiple:=byNumber And txt_search.Text.Contains("|"), isRange:=byNumber And txt_search.Text.Contains("-"))
         End If
+        AccountingLinkMain.count_datagrid(False)
         AccountingLinkMain.show_loaded_counts()
         common.enable_buttons()
     End Sub

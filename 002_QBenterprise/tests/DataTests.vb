@@ -26,9 +26,18 @@ Partial Public Class ProgramTests
                                                    Return RowsOf("Invoice").Select(Function(r) CStr(r.Cells(4).Value)).OrderBy(Function(n) n).ToArray()
                                                End Function)
                      End Function
+        ' As at a start with no load yet: no QuickBooks terms read. A search reads them, as a load
+        ' does, so it adds none that QuickBooks has, and counts the grid.
+        Dim logged As Integer = TheProgram.Run(Function()
+                                                   Window.QBTerms_standard = New String(0) {}
+                                                   Window.QBTerms_datedriven = New String(0) {}
+                                                   Return Window.txt_history.TextLength
+                                               End Function)
         Assert.Equal({"1002"}, search("Invoice by Number", "1002"))
         Assert.Equal({"1001", "1003"}, search("Invoice by Number", "1001|1003"))
         Assert.Equal({"1001", "1002", "1003"}, search("Invoice by Number", "1001-1003"))
+        Assert.DoesNotContain("already in use", TheProgram.Run(Function() Window.txt_history.Text.Substring(logged)))
+        Assert.NotEqual("0 of 0", TheProgram.Run(Function() Window.lbl_selected_inv.Text))
         Assert.Equal({"1000", "1001", "1002"}, search("Invoice by Date Range", ""))
         Assert.Equal("Yes", TheProgram.Run(Function() Window.Data_Exists))
     End Sub
