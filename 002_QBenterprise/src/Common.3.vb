@@ -533,6 +533,8 @@ Partial Public Class Common
 		My.Forms.AccountingLinkMain.PrintDialog1.Document = My.Forms.AccountingLinkMain.PrintDocument1
 		If My.Forms.AccountingLinkMain.PrintDialog1.ShowDialog() = DialogResult.OK Then
 			Try
+				' A print preview leaves its own controller on the document; printing takes a plain one.
+				My.Forms.AccountingLinkMain.PrintDocument1.PrintController = New Printing.StandardPrintController()
 				My.Forms.AccountingLinkMain.PrintDocument1.Print()
 			Catch ex As Exception
 				MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Print Error")

@@ -51,7 +51,27 @@ Partial Public Class ProgramTests
                        End Sub)
         Assert.True(pages > 1, String.Join(" | ", TheProgram.Messages))
         Assert.Equal("", TheProgram.Run(Function() Window.StringToPrint))
+        ' Print Logs after the preview still sends a job to the printer.
+        Dim printed As Integer = PrintedJobs()
+        TheProgram.OnDialog = Function(f As Form)
+                                  If Not AllControls(f).Any(Function(c) c.Text = "Print range") Then Return False
+                                  f.AcceptButton.PerformClick()
+                                  Return True
+                              End Function
+        TheProgram.Run(Sub() Press(Window.btn_printLogs))
+        TheProgram.OnDialog = Nothing
+        For wait = 1 To 60
+            If PrintedJobs() > printed Then Exit For
+            Threading.Thread.Sleep(500)
+        Next
+        Assert.True(PrintedJobs() > printed, String.Join(" | ", TheProgram.Messages))
     End Sub
+
+    Private Shared Function PrintedJobs() As Integer
+        Using lpstat = Process.Start(New ProcessStartInfo("lpstat", "-W completed -o") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Return lpstat.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length
+        End Using
+    End Function
 
     <Fact>
     Public Sub Job14_ShowXmlLogOpensTheSavedLogInDebugMode()

@@ -112,6 +112,7 @@ Public Module TheProgram
                     Dim wanted As String = If(Answers.Count > 0, Answers.Dequeue(), "")
                     Dim button = If(buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = wanted), buttons.FirstOrDefault(Function(b) b.Text.Replace("&", "") = "OK" Or b.Text.Replace("&", "") = "Yes"))
                     If button IsNot Nothing Then button.PerformClick() Else f.Close()
+                ElseIf OnDialog IsNot Nothing AndAlso OnDialog(f) Then
                 ElseIf f.GetType().Namespace <> "QBenterprise" And AllControls(f).OfType(Of TextBox)().Any() And buttons.Any(Function(b) b.Text = "OK") And buttons.Any(Function(b) b.Text = "Cancel") Then
                     If Inputs.Count > 0 Then
                         AllControls(f).OfType(Of TextBox)().First().Text = Inputs.Dequeue()
@@ -119,7 +120,6 @@ Public Module TheProgram
                     Else
                         buttons.First(Function(b) b.Text.Replace("&", "") = "Cancel").PerformClick()
                     End If
-                ElseIf OnDialog IsNot Nothing AndAlso OnDialog(f) Then
                 ElseIf f.AcceptButton IsNot Nothing Then
                     f.AcceptButton.PerformClick()
                 Else
