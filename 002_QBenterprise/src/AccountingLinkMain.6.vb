@@ -218,9 +218,11 @@ Partial Public Class AccountingLinkMain
                     Me.Activate()
                     Me.BringToFront()
                     MsgBox("The Accounting link has been updated." + vbCrLf + vbCrLf + "Press OK to restart the Accounting Link.", MsgBoxStyle.OkOnly, "Update Successful")
-                    ' Run new apps
-                    Process.Start(Application.ExecutablePath)
+                    ' Run new apps once this one has ended: a copy started while this single-instance
+                    ' program runs hands over to it and ends.
+                    AddHandler Application.ApplicationExit, Sub() Process.Start(IO.Path.Combine(whereAreWe, "QBenterprise.exe"))
                     ' quit
+                    doClose = True
                     Application.Exit()
                 Catch ex As Exception
                     txttoadd = "Error updating to latest version: " + ex.Message + vbCrLf

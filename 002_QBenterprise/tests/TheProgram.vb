@@ -43,11 +43,17 @@ Public Module TheProgram
     ''' answered with host localhost and the talreVo stand-in's user demo.
     ''' </summary>
     Public Sub Start()
-        If Not started Then
-            started = True
+        If Window IsNot Nothing AndAlso Window.IsDisposed Then
+            ' The program has ended (a self-update ends it); it starts again, past its first run.
+            started = False
+            shown.Reset()
+        ElseIf Not started Then
             For Each reply In {"localhost", "demo", "demo123"}
                 Inputs.Enqueue(reply)
             Next
+        End If
+        If Not started Then
+            started = True
             Dim ui As New Thread(Sub() Call New TestStart().Run(New String() {}))
             ui.SetApartmentState(ApartmentState.STA)
             ui.IsBackground = True
