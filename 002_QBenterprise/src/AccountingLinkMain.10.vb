@@ -26,10 +26,10 @@ Partial Public Class AccountingLinkMain
         End If
 
         uncheckallsearch()
-        ' Setting SelectedIndex to 0 on an empty list throws, so fill_searchbox must already have
+        ' Setting SelectedIndex to 0 on an empty list throws, so it is set only when fill_searchbox
         ' added at least one option. The first option is then whichever enabled record type comes
         ' first in fill_searchbox.
-        Search_Data.cb_search.SelectedIndex = 0
+        If Search_Data.cb_search.Items.Count > 0 Then Search_Data.cb_search.SelectedIndex = 0
 
         ' Old rows are cleared before the search window appears, so its results replace the grid
         ' instead of adding to it. Both dates then start at today.
