@@ -110,8 +110,8 @@ Partial Public Class AccountingLinkMain
                         txttoadd = "[Duplicate Record found in QuickBooks]"
                         common.writeLogToTalreVo(inventoryJournalResult.JournalNoString, "Inventory Journal", txttoadd, 2, "")
                         ' A duplicate is treated as a success reply, so it goes through the
-                        ' success branch below. That branch sets flag again from test mode,
-                        ' replacing the value chosen here.
+                        ' success branch below. In test mode that branch clears flag;
+                        ' otherwise the value chosen here is kept.
                         reply = "statusCode=""0"""
                         If cb_flagondup.Checked = True Then
                             flag = True
@@ -133,7 +133,7 @@ Partial Public Class AccountingLinkMain
                             ' In test mode the journal is posted but left unflagged, so it will be
                             ' offered for export again.
                             flag = False
-                        Else
+                        ElseIf exists.Exists = False Then
 
                             flag = True
                         End If
@@ -419,11 +419,11 @@ Partial Public Class AccountingLinkMain
 
                 If assignment.Length > 0 Then
                     Dim parts = assignment.Split("=")
-                    If parts(0) = "username" Then
+                    If parts(0) = "username" AndAlso parts.Length > 1 Then
                         txt_talrevo_username.Text = parts(1)
 
                     End If
-                    If parts(0) = "password" Then
+                    If parts(0) = "password" AndAlso parts.Length > 1 Then
                         txt_talrevo_password.Text = parts(1)
 
                     End If
