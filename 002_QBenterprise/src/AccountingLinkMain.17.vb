@@ -142,9 +142,9 @@ Partial Public Class AccountingLinkMain
                 ' A payment row whose column 4 text is already found in payment_term is treated as
                 ' a repeat: it is dropped from the all-rows total and, if ticked, from the
                 ' all-selected total. Example: two ticked rows holding "P7" give payment_count 1,
-                ' display_payment_count 1 and allrows_count 2 - 1 = 1. The match is a substring
-                ' search, not a whole-word one.
-                If InStr(payment_term, display_p) <> 0 Then
+                ' display_payment_count 1 and allrows_count 2 - 1 = 1. The match is a whole-word
+                ' one, not a substring search.
+                If InStr(payment_term & " ", " " & display_p & " ") <> 0 Then
                     allrows_count = allrows_count - 1
                     If cell_select.Value = True Then
                         allselected_count = allselected_count - 1
@@ -163,7 +163,7 @@ Partial Public Class AccountingLinkMain
 
                 p = amount_cell.Value
 
-                If InStr(payment_term, p) <> 0 Then
+                If InStr(payment_term & " ", " " & p & " ") <> 0 Then
                     allrows_count = allrows_count - 1
                     If cell_select.Value = True Then
                         allselected_count = allselected_count - 1
@@ -215,9 +215,9 @@ Partial Public Class AccountingLinkMain
                 U_inventory_count += 1
             End If
 
-            ' Lets the form handle pending messages on each row so the window keeps repainting
-            ' during a long count.
-            Application.DoEvents()
+            ' Repaints the form on each row so the window keeps showing during a long count. It
+            ' handles no clicks, which could start a second count over this one's counters.
+            Me.Update()
         Next
 
 
