@@ -173,10 +173,12 @@ Partial Public Class AccountingLinkMain
     ''' </summary>
     Function CopyKey(ByVal ParentKey As Microsoft.Win32.RegistryKey, ByVal NewParentKey As Microsoft.Win32.RegistryKey, ByVal keyNameToCopy As String, ByVal newKeyName As String)
         'Create a new subkey and open the subkey to copy
-        Dim destinationKey As Microsoft.Win32.RegistryKey = NewParentKey.CreateSubKey(newKeyName)
-        Dim sourceKey As Microsoft.Win32.RegistryKey = ParentKey.OpenSubKey(keyNameToCopy)
-        'Call my recursive function to copy all the subkeys and values.
-        RecurseCopyKey(sourceKey, destinationKey)
+        Using destinationKey As Microsoft.Win32.RegistryKey = NewParentKey.CreateSubKey(newKeyName)
+            Using sourceKey As Microsoft.Win32.RegistryKey = ParentKey.OpenSubKey(keyNameToCopy)
+                'Call my recursive function to copy all the subkeys and values.
+                RecurseCopyKey(sourceKey, destinationKey)
+            End Using
+        End Using
         Return True
     End Function
     ''' <summary>
@@ -208,9 +210,11 @@ Partial Public Class AccountingLinkMain
         For Each subkey In sourceKey.GetSubKeyNames()
             ' Subkeys are copied depth first, and each destination subkey is created before its
             ' contents are copied.
-            Dim scrKey As Microsoft.Win32.RegistryKey = sourceKey.OpenSubKey(subkey)
-            Dim dskKey As Microsoft.Win32.RegistryKey = destinationKey.CreateSubKey(subkey)
-            RecurseCopyKey(scrKey, dskKey)
+            Using scrKey As Microsoft.Win32.RegistryKey = sourceKey.OpenSubKey(subkey)
+                Using dskKey As Microsoft.Win32.RegistryKey = destinationKey.CreateSubKey(subkey)
+                    RecurseCopyKey(scrKey, dskKey)
+                End Using
+            End Using
         Next
         Return True
     End Function
@@ -243,11 +247,11 @@ Partial Public Class AccountingLinkMain
             reply = reply & "</EntityFilter>"
             reply = reply & "<RefNumberFilter>"
             reply = reply & "<MatchCriterion>Contains</MatchCriterion>"
-            reply = reply & "<RefNumber>" & invoice & "</RefNumber>"
+            reply = reply & "<RefNumber>" & common.correctXML(invoice) & "</RefNumber>"
             reply = reply & "</RefNumberFilter>"
         Else
             ' Invoices and credit memos are queried by the exact reference number.
-            reply = reply & "<RefNumber>" & invoice & "</RefNumber>"
+            reply = reply & "<RefNumber>" & common.correctXML(invoice) & "</RefNumber>"
         End If
         ' Line items are needed because the modify request has to resend every existing line.
         reply = reply & "<IncludeLineItems>1</IncludeLineItems>"
@@ -327,7 +331,7 @@ Partial Public Class AccountingLinkMain
                             ' difference under half a cent becomes 0, so no request is sent.
                             taxvar = Math.Round(taxvar, 2, MidpointRounding.AwayFromZero)
                             Dim counter As Integer = 0
-                            Dim InvoiceLineXML As XmlNodeList = xmlDoc.GetElementsByTagName(If(type = "Bill", "Item", type) & "LineRet")
+                            Dim InvoiceLineXML As XmlNodeList = inode.SelectNodes(".//" & If(type = "Bill", "Item", type) & "LineRet")
                             ' When there are no lines, this makes an empty array (upper bound -1),
                             ' and no lines are resent.
                             Dim allinvlines(InvoiceLineXML.Count - 1) As String
