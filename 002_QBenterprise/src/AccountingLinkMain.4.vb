@@ -22,7 +22,7 @@ Partial Public Class AccountingLinkMain
 		GetVendorCredit &= "</EntityFilter>"
 		GetVendorCredit &= "<RefNumberFilter>"
 		GetVendorCredit &= "<MatchCriterion>Contains</MatchCriterion>"
-		GetVendorCredit &= "<RefNumber>" & thisVendorCredit & "</RefNumber>"
+		GetVendorCredit &= "<RefNumber>" & common.correctXML(thisVendorCredit) & "</RefNumber>"
 		GetVendorCredit &= "</RefNumberFilter>"
 		GetVendorCredit &= "</VendorCreditQueryRq>"
 		GetVendorCredit &= "</QBXMLMsgsRq>"
@@ -95,7 +95,7 @@ Partial Public Class AccountingLinkMain
 		GetReceipt &= "</EntityFilter>"
 		GetReceipt &= "<RefNumberFilter>"
 		GetReceipt &= "<MatchCriterion>Contains</MatchCriterion>"
-		GetReceipt &= "<RefNumber>" & thisReceipt & "</RefNumber>"
+		GetReceipt &= "<RefNumber>" & common.correctXML(thisReceipt) & "</RefNumber>"
 		GetReceipt &= "</RefNumberFilter>"
 		GetReceipt &= "</BillQueryRq>"
 		GetReceipt &= "</QBXMLMsgsRq>"
@@ -165,7 +165,7 @@ Partial Public Class AccountingLinkMain
 			GetPayment += """?><QBXML><QBXMLMsgsRq onError=""stopOnError""><ReceivePaymentQueryRq><TxnDateRangeFilter><FromTxnDate></FromTxnDate><ToTxnDate>" & txnDate & "</ToTxnDate></TxnDateRangeFilter><EntityFilter><FullName>" & common.correctXML(customerName) & "</FullName></EntityFilter><OwnerID>" & QBPaymentDataExtensionGUID & "</OwnerID></ReceivePaymentQueryRq></QBXMLMsgsRq></QBXML>"
 
 		Else
-			GetPayment += """?><QBXML><QBXMLMsgsRq onError=""stopOnError""><ReceivePaymentQueryRq><RefNumber>" & thisPayment & "</RefNumber></ReceivePaymentQueryRq></QBXMLMsgsRq></QBXML>"
+			GetPayment += """?><QBXML><QBXMLMsgsRq onError=""stopOnError""><ReceivePaymentQueryRq><RefNumber>" & common.correctXML(thisPayment) & "</RefNumber></ReceivePaymentQueryRq></QBXMLMsgsRq></QBXML>"
 
 		End If
 		Dim strPaymentResponse As String = ""
