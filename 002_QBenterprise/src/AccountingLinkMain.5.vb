@@ -188,7 +188,7 @@ Partial Public Class AccountingLinkMain
                     common.writeLogToTalreVo("", "Info", "talreVo Edition: Enterprise", 9, "")
                     talreVoConnectionInfo.talreVoType = "E"
                     talreVoConnectionInfo.fullHost = "https://" + talreVoConnectionInfo.host
-                ElseIf (cb_talrevo_type.SelectedIndex) < 4 Then
+                ElseIf (cb_talrevo_type.SelectedIndex) > 0 And (cb_talrevo_type.SelectedIndex) < 4 Then
                     common.writeLogToTalreVo("", "Info", "talreVo Edition: Streamline", 9, "")
                     talreVoConnectionInfo.talreVoType = "S"
                     talreVoConnectionInfo.fullHost = simPROstreamline_webaddress
