@@ -154,6 +154,8 @@ Partial Public Class AccountingLinkMain
             Dim response As WebResponse = Request.GetResponse()
             Dim reader As New StreamReader(response.GetResponseStream(), Encoding.ASCII)
             Dim result As String = reader.ReadToEnd()
+            reader.Close()
+            response.Close()
             result = result.Substring(result.IndexOf("<"))
             If InStr(result, "<Status>Ok") Then
                 Return False
@@ -198,23 +200,30 @@ Partial Public Class AccountingLinkMain
                 End Try
 
                 Try
-                    Dim Response As System.Net.HttpWebResponse = CType(System.Net.HttpWebRequest.Create("https://updates.example/update/" + accountingLinkType + "/" + LargeRevision_toupgrade + "/" + SmallRevision_toupgrade + "/QBenterprise.exe").GetResponse, Net.HttpWebResponse)
-                    Dim Stream As Stream = Response.GetResponseStream
-                    Dim ByteBuffer(2000000) As Byte
-                    Dim BytesRead As Integer
-                    Dim ToBeRead As Integer = ByteBuffer.Length
-                    While ToBeRead > 0
-                        Dim Read As Integer = Stream.Read(ByteBuffer, BytesRead, ToBeRead)
-                        If Read = 0 Then Exit While
-                        BytesRead += Read
-                        ToBeRead -= Read
-                    End While
-                    ' Save new exe to disk
                     Dim whereAreWe = common.path
-                    Dim FileStream As New FileStream(whereAreWe & "\QBenterprise.exe", FileMode.OpenOrCreate, FileAccess.Write)
-                    FileStream.Write(ByteBuffer, 0, BytesRead)
-                    Stream.Close()
-                    FileStream.Close()
+                    Using Response As System.Net.HttpWebResponse = CType(System.Net.HttpWebRequest.Create("https://updates.example/update/" + accountingLinkType + "/" + LargeRevision_toupgrade + "/" + SmallRevision_toupgrade + "/QBenterprise.exe").GetResponse, Net.HttpWebResponse)
+                        Using Stream As Stream = Response.GetResponseStream
+                            Dim ByteBuffer(2000000) As Byte
+                            Dim BytesRead As Integer
+                            Dim ToBeRead As Integer = ByteBuffer.Length
+                            While ToBeRead > 0
+                                Dim Read As Integer = Stream.Read(ByteBuffer, BytesRead, ToBeRead)
+                                If Read = 0 Then Exit While
+                                BytesRead += Read
+                                ToBeRead -= Read
+                                If ToBeRead = 0 Then
+                                    ReDim Preserve ByteBuffer(ByteBuffer.Length * 2)
+                                    ToBeRead = ByteBuffer.Length - BytesRead
+                                End If
+                            End While
+                            ' Save new exe to disk
+                            Using FileStream As New FileStream(whereAreWe & "\QBenterprise.exe", FileMode.OpenOrCreate, FileAccess.Write)
+                                FileStream.Write(ByteBuffer, 0, BytesRead)
+                                Stream.Close()
+                                FileStream.Close()
+                            End Using
+                        End Using
+                    End Using
                     Me.Activate()
                     Me.BringToFront()
                     MsgBox("The Accounting link has been updated." + vbCrLf + vbCrLf + "Press OK to restart the Accounting Link.", MsgBoxStyle.OkOnly, "Update Successful")
@@ -425,11 +434,11 @@ Partial Public Class AccountingLinkMain
             End If
             If windowHandle2 > 0 Then
                 setPassword2()
-                windowHandle = 0
+                windowHandle2 = 0
             End If
             If windowHandle3 > 0 Then
                 setPassword3()
-                windowHandle = 0
+                windowHandle3 = 0
             End If
         Catch ex As Exception
 
