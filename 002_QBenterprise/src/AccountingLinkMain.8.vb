@@ -45,8 +45,10 @@ Partial Public Class AccountingLinkMain
                 File.Move(settingsPath & "\" & settingsFileName, settingsPath & "\" & settingsFileName.Replace(".ini", ".bak"))
             Catch ex2 As Exception
             End Try
+            doClose = True
             Application.Exit()
             Me.Close()
+            Exit Sub
         End Try
 
         'Check for Debug Setting in Ini File
@@ -498,8 +500,12 @@ Partial Public Class AccountingLinkMain
             stream.Write(formDataBytes, 0, formDataBytes.Length)
             stream.Close()
 
-            Dim response As WebResponse = req.GetResponse()
-            Dim loginString As String = (New StreamReader(response.GetResponseStream(), System.Text.Encoding.ASCII)).ReadToEnd()
+            Dim loginString As String
+            Using response As WebResponse = req.GetResponse()
+                Using reader As New StreamReader(response.GetResponseStream(), System.Text.Encoding.ASCII)
+                    loginString = reader.ReadToEnd()
+                End Using
+            End Using
 
             loginString = loginString.Substring(loginString.IndexOf("<"))
 
