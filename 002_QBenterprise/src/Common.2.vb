@@ -38,7 +38,7 @@ Partial Public Class Common
 
                 If result <> "" Then
 
-                    Dim converted = JObject.Parse(result).Item("result").Children
+                    Dim converted = If(JObject.Parse(result).Item("result"), New JArray()).Children
 
                     Dim u As IList(Of CompaniesResult) = New List(Of CompaniesResult)()
 
@@ -81,6 +81,7 @@ Partial Public Class Common
                                 For Each company As CompaniesResult In u
                                     AccountingLinkMain.txt_test.Text += decodeXML(company.CompanyName, False) & ", "
                                     AccountingLinkMain.txttoadd = y.ToString & ": " & decodeXML(company.CompanyName, False) & vbCrLf
+                                    y += 1
                                 Next
                                 AccountingLinkMain.txt_test.Text = AccountingLinkMain.txt_test.Text.Substring(0, AccountingLinkMain.txt_test.Text.Length - 2)
                                 AccountingLinkMain.txt_test.Text += vbCrLf
@@ -122,6 +123,11 @@ Partial Public Class Common
                 Dim result As String = getsimPROResponse(rhonda, False, "", "", Nothing)
                 write_debug("[test_talrevo] :: V10 RESPONSE: ")
                 write_debug(result)
+
+                If result = "" Then
+                    stepsComplete = False
+                    Return stepsComplete
+                End If
 
                 'Initialize variables
                 result = result.Substring(result.IndexOf("<"))
@@ -448,20 +454,28 @@ Partial Public Class Common
                 dataStream.Close()
 
                 response = request.GetResponse()
-                If AccountingLinkMain.V11 = True Then
-                    Dim result As String = New StreamReader(response.GetResponseStream(), System.Text.Encoding.UTF8).ReadToEnd()
+                Using response
+                    If AccountingLinkMain.V11 = True Then
+                        Dim result As String
+                        Using reader As New StreamReader(response.GetResponseStream(), System.Text.Encoding.UTF8)
+                            result = reader.ReadToEnd()
+                        End Using
 
-                    write_debug("[getsimPROResponse] :: V11 Response: ")
-                    write_debug(result)
-                    Return result
-                Else
-                    Dim result As String = New StreamReader(response.GetResponseStream(), System.Text.Encoding.ASCII).ReadToEnd()
-                    result = decodeXML(result, True)
+                        write_debug("[getsimPROResponse] :: V11 Response: ")
+                        write_debug(result)
+                        Return result
+                    Else
+                        Dim result As String
+                        Using reader As New StreamReader(response.GetResponseStream(), System.Text.Encoding.ASCII)
+                            result = reader.ReadToEnd()
+                        End Using
+                        result = decodeXML(result, True)
 
-                    write_debug("[getsimPROResponse] :: V10 Response: ")
-                    write_debug(result)
-                    Return result
-                End If
+                        write_debug("[getsimPROResponse] :: V10 Response: ")
+                        write_debug(result)
+                        Return result
+                    End If
+                End Using
 
 
             Else
