@@ -122,7 +122,6 @@ Partial Public Class Common
 					' below always runs.
 					line = line.Replace("&#039;", "'")
 					line = line.Replace("&quot;", Chr(34))
-					line = line.Replace("&amp;", "&")
 					line = line.Replace("&lt;", "<")
 					line = line.Replace("&gt;", ">")
 					line = line.Replace("&#96;", "`")
@@ -136,6 +135,7 @@ Partial Public Class Common
 					line = line.Replace("&#61;", "=")
 					line = line.Replace("&#64;", "@")
 					line = line.Replace("&#63;", "?")
+					line = line.Replace("&amp;", "&")
 					line = line.Replace("<br />", " ")
 
 				End If
@@ -184,14 +184,14 @@ Partial Public Class Common
 	End Function
 
 	Public Function replace_chars(ByVal line As String)
+		line = line.Replace("&", "&amp;")
+		line = line.Replace("#", "&#35;")
 		line = line.Replace("'", "&#039;")
 		line = line.Replace(Chr(34), "&quot;")
-		line = line.Replace("&", "&amp;")
 		line = line.Replace("<", "&lt;")
 		line = line.Replace(">", "&gt;")
 
 		line = line.Replace("`", "&#96;")
-		line = line.Replace("#", "&#35;")
 		line = line.Replace("%", "&#37;")
 		line = line.Replace("^", "&#94;")
 		line = line.Replace("!", "&#33;")
@@ -364,8 +364,8 @@ Partial Public Class Common
 				singleHostname = key.Value
 			Next
 		End If
-		' This needs at least one HOSTS entry, or setting index 0 throws.
-		My.Forms.AccountingLinkMain.cb_hosts.SelectedIndex = 0
+		' Index 0 is selected only when there is at least one HOSTS entry.
+		If My.Forms.AccountingLinkMain.cb_hosts.Items.Count > 0 Then My.Forms.AccountingLinkMain.cb_hosts.SelectedIndex = 0
 		' If HOSTID is not among the keys, IndexOf gives -1 and the selection is cleared.
 		My.Forms.AccountingLinkMain.cb_hosts.SelectedIndex = My.Forms.AccountingLinkMain.hostKeys.IndexOf(My.Forms.AccountingLinkMain.parsedData("LOGIN")("HOSTID"))
 		If My.Forms.AccountingLinkMain.cb_hosts.Items.Count > 1 Then
@@ -505,8 +505,8 @@ Partial Public Class Common
 	End Function
 	Public Function getHostKey()
 		Dim Key As Integer = 0
-		If My.Forms.AccountingLinkMain.isMultiHost Then
-			' The key name is converted to Integer. It is 0 when not multi-host.
+		If My.Forms.AccountingLinkMain.isMultiHost AndAlso My.Forms.AccountingLinkMain.cb_hosts.SelectedIndex >= 0 Then
+			' The key name is converted to Integer. It is 0 when not multi-host or no host is selected.
 			Key = My.Forms.AccountingLinkMain.hostKeys.Item(My.Forms.AccountingLinkMain.cb_hosts.SelectedIndex)
 		End If
 
