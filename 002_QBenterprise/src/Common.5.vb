@@ -906,7 +906,7 @@ Partial Public Class Common
                     If xml = "ClientInvoice" Then xml = "Invoice"
                     If xml = "InventoryJournal" Then xml = "InventoryJounal"
                     Dim nodes = ReadXML.GetElementsByTagName(xml)
-                    If Not InStr("not found", xmlResults) Then
+                    If InStr(xmlResults, "not found") = 0 Then
 
                         Search_Data.datatotalcount += nodes.Count
 
