@@ -207,8 +207,10 @@ Partial Public Class Common
 
             If response.Contains("Access denied. Wrong credentials") Then
                 AccountingLinkMain.run_setup_wizard()
-                checkVersion(host)
-            ElseIf response <> "" Then
+                If host = "" Then talreVoAddress = AccountingLinkMain.talreVoConnectionInfo.host
+                response = getsimPROResponse(Nothing, False, talreVoAddress, method, Nothing, False, False, True)
+            End If
+            If response <> "" Then
                 Dim obj As JToken = JObject.Parse(response)("result")
                 Dim JS As New JsonSerializerSettings()
                 JS.NullValueHandling = NullValueHandling.Ignore
@@ -367,6 +369,8 @@ Partial Public Class Common
 
             ' Read the whole contents and return as a string
             Dim response As String = reader.ReadToEnd()
+            reader.Close()
+            respon.Close()
         Catch ex As Exception
 
         End Try
