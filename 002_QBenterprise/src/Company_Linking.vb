@@ -36,6 +36,7 @@ Public Class Company_Linking
             End If
             counter = counter + 1
         End While
+        regKey.Close()
         Me.Hide()
     End Sub
 End Class
