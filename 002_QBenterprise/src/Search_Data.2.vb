@@ -144,7 +144,7 @@ Partial Public Class Search_Data
             ' the last name it finds.
             Dim groupNodes As XmlNodeList = xmlDoc.GetElementsByTagName("CompanyGroups").Item(0).SelectNodes("//CompanyGroup")
 
-            If Not InStr("not found", response) Then
+            If InStr(response, "not found") = 0 Then
                 For i As Integer = 0 To groupNodes.Count - 1
                     If groupNodes(i).SelectSingleNode("./CompanyGroupName") IsNot Nothing Then
                         groupName = groupNodes(i).SelectSingleNode("./CompanyGroupName").InnerText
@@ -162,7 +162,7 @@ Partial Public Class Search_Data
     End Function
 
     Private Sub Search_Data_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        cb_search.SelectedIndex = 0
+        If cb_search.Items.Count > 0 Then cb_search.SelectedIndex = 0
 
         ' Day and month are zero-padded into dd-MM-yyyy. For example, day 5 and month 3 give
         ' "05-03-" followed by the four-digit year. The field is appended to rather than reset, so
