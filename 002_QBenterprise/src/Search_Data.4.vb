@@ -562,7 +562,7 @@ Partial Public Class Search_Data
                                         Else
                                             datatotalcount += AccountReceivableList.Count
                                             AccountingLinkMain.xml_client_count += AccountReceivableList.Count
-                                            AccountingLinkMain.ProgressBar1.Maximum = AccountingLinkMain.ProgressBar2.Maximum + AccountReceivableList.Count
+                                            AccountingLinkMain.ProgressBar1.Maximum = AccountingLinkMain.ProgressBar1.Maximum + AccountReceivableList.Count
                                             process_client_v11(AccountReceivableList)
                                         End If
                                     End If
