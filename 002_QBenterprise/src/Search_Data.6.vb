@@ -35,6 +35,7 @@ Partial Public Class Search_Data
                 Dim parameters As Specialized.NameValueCollection = New Specialized.NameValueCollection
                 Dim warning As String = ""
                 Dim invoices As New ArrayList
+                amount = 0
 
                 ' These are added before validation so invalid rows also carry the JSON and record
                 ' number.
@@ -149,10 +150,10 @@ Partial Public Class Search_Data
                         'Finance Fee Payments
                         data.FinanceFeeAmount = CStr(0)
                         If (data.FinanceFee IsNot Nothing) AndAlso (data.FinanceFee.Count > 0) Then
+                            validationerror = False
+                            msg = ""
                             For Each ff As FinanceFeeBreakdown In data.FinanceFee
                                 data.FinanceFeeAmount = CStr(CDec(data.FinanceFeeAmount) + CDec(ff.AmountIncTax))
-                                validationerror = False
-                                msg = ""
                                 If ff.AccountNo = "" Then
                                     AccountingLinkMain.txttoadd = "Finance Charge Account Number is empty"
                                     common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, logTypeConstants.Warning, "")
@@ -305,7 +306,7 @@ Partial Public Class Search_Data
                                     'Set total data count
                                     datatotalcount = datatotalcount + xmlresults1.Count
                                     AccountingLinkMain.xml_invoices_count = AccountingLinkMain.xml_invoices_count + xmlresults1.Count
-                                    AccountingLinkMain.ProgressBar1.Maximum = AccountingLinkMain.ProgressBar2.Maximum + xmlresults1.Count
+                                    AccountingLinkMain.ProgressBar1.Maximum = AccountingLinkMain.ProgressBar1.Maximum + xmlresults1.Count
 
                                     process_client_invoices_v11(xmlresults1)
                                 End If
