@@ -283,7 +283,7 @@ Partial Public Class Search_Data
                                 Dim qbXMLItemLine As New QBXMLItemLine
                                 Dim tempItemListID As String = ""
                                 qbXMLItemLine.ItemRef = New QBXMLListType
-                                If String.IsNullOrEmpty(invResult.FreightTaxCode) Then
+                                If Not String.IsNullOrEmpty(invResult.FreightTaxCode) Then
                                     ' US and CA files take the item by FullName, other countries
                                     ' by ListID.
                                     If AccountingLinkMain.QBHostInfo.CountryMode = "US" Or AccountingLinkMain.QBHostInfo.CountryMode = "CA" Then
@@ -336,7 +336,7 @@ Partial Public Class Search_Data
                                     Dim qbXMLItemLine As New QBXMLItemLine
                                     Dim tempItemListID As String = ""
                                     qbXMLItemLine.ItemRef = New QBXMLListType
-                                    If String.IsNullOrEmpty(invResult.RestockingFeeTaxCode) Then
+                                    If Not String.IsNullOrEmpty(invResult.RestockingFeeTaxCode) Then
                                         If AccountingLinkMain.QBHostInfo.CountryMode = "US" Or AccountingLinkMain.QBHostInfo.CountryMode = "CA" Then
                                             tempItemListID = common.getQBItem(common.correctXML(invResult.RestockingFeeTaxCode), "purchase", invResult.RestockingFeeAmountIncTax - invResult.RestockingFeeAmountExTax, True)
                                             qbXMLItemLine.ItemRef.FullName = tempItemListID
@@ -462,14 +462,14 @@ Partial Public Class Search_Data
                                         qbXMLItemLine.ClassRef.FullName = common.correctXML(resDepartment.Name)
                                     End If
                                 ElseIf AccountingLinkMain.cb_businessGroupTracking.Checked Then
-                                    If resDepartment.Tracking.ToLower <> "false" And Not String.IsNullOrEmpty(resDepartment.Tracking) Then
+                                    If Not String.IsNullOrEmpty(resDepartment.Tracking) AndAlso resDepartment.Tracking.ToLower <> "false" Then
                                         If get_customerCategory(resDepartment.Tracking) Then
                                             qbXMLItemLine.ClassRef = New QBXMLListType
                                             qbXMLItemLine.ClassRef.FullName = common.correctXML(resDepartment.Tracking)
                                         End If
                                     End If
                                 ElseIf AccountingLinkMain.cb_categoryTracking.Checked Then
-                                    If invResult.Category.ToLower <> "false" And Not String.IsNullOrEmpty(invResult.Category) Then
+                                    If Not String.IsNullOrEmpty(invResult.Category) AndAlso invResult.Category.ToLower <> "false" Then
                                         If get_customerCategory(invResult.Category) Then
                                             qbXMLItemLine.ClassRef = New QBXMLListType
                                             qbXMLItemLine.ClassRef.FullName = common.correctXML(invResult.Category)
@@ -538,7 +538,7 @@ Partial Public Class Search_Data
                                                 qbXMLItemLine.ClassRef = New QBXMLListType
                                                 qbXMLItemLine.ClassRef.FullName = "CIS"
                                             End If
-                                        ElseIf AccountingLinkMain.cb_categoryTracking.Enabled Then
+                                        ElseIf AccountingLinkMain.cb_categoryTracking.Checked Then
                                             If get_customerCategory("CIS") Then
                                                 qbXMLItemLine.ClassRef = New QBXMLListType
                                                 qbXMLItemLine.ClassRef.FullName = "CIS"
