@@ -380,6 +380,7 @@ Partial Public Class Search_Data
 
         Dim replaced As Object = "$#%$@#@$#$#%&(*(*#*$$%#&%*#$*@(#$&@#$@#)$)@*#($*#(&%#$*(@#*$&@#(*$@(#&$@#(*%&#$$@)$(@#"
 
+        thistext = thistext.Replace(vbCrLf, replaced)
         thistext = thistext.Replace(Chr(10), replaced)
         thistext = thistext.Replace(Chr(13), replaced)
 
