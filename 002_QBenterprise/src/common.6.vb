@@ -211,9 +211,11 @@ Partial Public Class Common
         End If
 
         xmlWriter.WriteEndElement()
+        xmlWriter.WriteEndElement()
+        xmlWriter.Close()
 
-        ' Returns the stream itself, not a string. The caller reads whatever the writer has
-        ' flushed into it.
+        ' Returns the stream itself, not a string. The caller reads the completed document
+        ' from it.
         Return stringWriter
 
     End Function
