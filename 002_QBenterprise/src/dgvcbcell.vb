@@ -9,7 +9,7 @@ Friend Class dgvcbcell
             Dim size As System.Drawing.Size = CheckBoxRenderer.GetGlyphSize(graphics, CheckBoxState.CheckedDisabled)
             Dim loc As Point = cellBounds.Location
             loc.Offset(CInt((cellBounds.Width - size.Width - 1) / 2), CInt((cellBounds.Height - size.Height - 1) / 2))
-            If True.Equals(Me.Value) Then
+            If True.Equals(value) Then
                 CheckBoxRenderer.DrawCheckBox(graphics, loc, CheckBoxState.CheckedDisabled)
             Else
                 CheckBoxRenderer.DrawCheckBox(graphics, loc, CheckBoxState.UncheckedDisabled)
