@@ -13,6 +13,10 @@ Partial Public Class ProgramTests
             Assert.Contains(loaded, Function(x) x.Contains(request.Value))
         Next
         Assert.Contains("<RefNumber>1001</RefNumber>", TheProgram.Run(Function() Xml(Rows().First(Function(r) CStr(r.Cells(4).Value) = "1001"))))
+        ' A CRLF in talreVo's address is one line break.
+        Assert.Contains("<Addr2>Level 2</Addr2><Addr3>45 George Street</Addr3>", TheProgram.Run(Function() Xml(Rows().First(Function(r) CStr(r.Cells(4).Value) = "1001"))))
+        ' Payment 2005 is refused for its finance fee; the next payment totals its own invoices only.
+        Assert.Equal("200", TheProgram.Run(Function() DirectCast(RowsOf("Payment").First(Function(r) CStr(r.Cells(4).Value) = "2006").Cells(5).Value, Specialized.NameValueCollection)("PaymentTotal")))
         Assert.Contains("<CreditMemoAdd>", TheProgram.Run(Function() Xml(Rows().First(Function(r) CStr(r.Cells(4).Value) = "1003"))))
         Assert.Equal("Yes", TheProgram.Run(Function() Window.Data_Exists))
     End Sub
@@ -40,6 +44,17 @@ Partial Public Class ProgramTests
         Assert.NotEqual("0 of 0", TheProgram.Run(Function() Window.lbl_selected_inv.Text))
         Assert.Equal({"1000", "1001", "1002"}, search("Invoice by Date Range", ""))
         Assert.Equal("Yes", TheProgram.Run(Function() Window.Data_Exists))
+        ' With no record type ticked the search window opens with nothing to choose.
+        Assert.Equal(0, TheProgram.Run(Function()
+                                           Dim ticked = AllTypes().Where(Function(b) b.Checked).ToList()
+                                           For Each box In AllTypes()
+                                               box.Checked = False
+                                           Next
+                                           Press(Window.btn_search_data)
+                                           Dim choices As Integer = Forms.Search_Data.cb_search.Items.Count
+                                           ticked.ForEach(Sub(b) b.Checked = True)
+                                           Return choices
+                                       End Function))
     End Sub
 
     <Fact>
