@@ -16,8 +16,8 @@ Partial Public Class ProgramTests
         data("Update")("File") = "QBenterprise-4.1.exe"
         data("Update")("AlertMessage") = "Maintenance tonight"
         File.WriteAllText(dataFile, data.ToString())
-        ' The new version: this program, marked at its end.
-        File.WriteAllBytes(Path.Combine(root, ".run", "QBenterprise-4.1.exe"), File.ReadAllBytes(exe).Concat(Text.Encoding.ASCII.GetBytes("version 4.1")).ToArray())
+        ' The new version: this program, grown past 2 MB and marked at its end.
+        File.WriteAllBytes(Path.Combine(root, ".run", "QBenterprise-4.1.exe"), File.ReadAllBytes(exe).Concat(New Byte(2000000) {}).Concat(Text.Encoding.ASCII.GetBytes("version 4.1")).ToArray())
         Dim alert As String = ""
         Dim updated As Process = Nothing
         Try
