@@ -89,6 +89,9 @@ Partial Public Class ProgramTests
                            Window.txt_sales.Text = "talreVo Sales Default"
                            Window.txt_purchase.Text = "talreVo Purchase Default"
                            LoadData(AllTypes())
+                           ' A journal already in QuickBooks is not flagged while flagging duplicates is off.
+                           Window.cb_flagondup.Checked = False
+                           Window.getQBReply(Xml(RowsOf("Inventory").First(Function(r) CStr(r.Cells(4).Value) = "IJ000002")))
                            Press(Window.btn_post_data)
                        End Sub)
         Assert.Contains("Acme Constructions Pty Ltd", CompanyRefs("Customer"))
@@ -110,6 +113,7 @@ Partial Public Class ProgramTests
         Assert.DoesNotContain("2001", left)
         Assert.DoesNotContain("SW-88812", left)
         Assert.Contains("1007", left)
+        Assert.Contains("IJ000002", left)
     End Sub
 
     <Fact>
