@@ -416,7 +416,6 @@ Partial Public Class Search_Data
                             ' invalid below.
                             If warningexists = False Then
                                 If AccountingLinkMain.V11 = False Then
-                                    'This will handle the Issue #078
                                     resDepartment.AmountExTax = CStr(Math.Abs(CDec(resDepartment.AmountExTax)))
                                     resDepartment.AmountIncTax = CStr(Math.Abs(CDec(resDepartment.AmountIncTax)))
                                 End If
