@@ -411,13 +411,13 @@ Partial Public Class AccountingLinkMain
 
 
     Public Sub setPassword()
-        SendMessage(GetWindow(windowHandle, 5), EM_SETPASSWORDCHAR, asteriskKeyCode, 0)
+        SendMessage(GetWindow(windowHandle, GW_CHILD), EM_SETPASSWORDCHAR, asteriskKeyCode, 0)
     End Sub
     Public Sub setPassword2()
-        SendMessage(GetWindow(windowHandle2, 5), EM_SETPASSWORDCHAR, asteriskKeyCode, 0)
+        SendMessage(GetWindow(windowHandle2, GW_CHILD), EM_SETPASSWORDCHAR, asteriskKeyCode, 0)
     End Sub
     Public Sub setPassword3()
-        SendMessage(GetWindow(windowHandle3, 5), EM_SETPASSWORDCHAR, asteriskKeyCode, 0)
+        SendMessage(GetWindow(windowHandle3, GW_CHILD), EM_SETPASSWORDCHAR, asteriskKeyCode, 0)
     End Sub
 
 
