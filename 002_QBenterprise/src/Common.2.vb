@@ -97,8 +97,8 @@ Partial Public Class Common
 
                 ServicePointManager.ServerCertificateValidationCallback = New RemoteCertificateValidationCallback(AddressOf ValidateCertificate)
 
-                Dim rhonda As MemoryStream = New MemoryStream()
-                Dim writer As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(rhonda)
+                Dim xmlRequest As MemoryStream = New MemoryStream()
+                Dim writer As System.Xml.XmlWriter = System.Xml.XmlWriter.Create(xmlRequest)
 
                 writer.WriteStartElement("Details")
                 writer.WriteStartElement("Login")
@@ -120,7 +120,7 @@ Partial Public Class Common
 
                 writer.Close()
 
-                Dim result As String = getsimPROResponse(rhonda, False, "", "", Nothing)
+                Dim result As String = getsimPROResponse(xmlRequest, False, "", "", Nothing)
                 write_debug("[test_talrevo] :: V10 RESPONSE: ")
                 write_debug(result)
 
@@ -276,7 +276,7 @@ Partial Public Class Common
         Return True
     End Function
 
-    Public Function getsimPROResponse(rhonda As MemoryStream, Optional useWeb2 As Boolean = False, Optional otherHost As String = "", Optional procedure As String = "", Optional optionals As IList(Of ExtraList) = Nothing, Optional ByVal sendCompanyID As Boolean = True, Optional ByVal isTest As Boolean = False, Optional ByVal supressErrors As Boolean = False)
+    Public Function getsimPROResponse(xmlRequest As MemoryStream, Optional useWeb2 As Boolean = False, Optional otherHost As String = "", Optional procedure As String = "", Optional optionals As IList(Of ExtraList) = Nothing, Optional ByVal sendCompanyID As Boolean = True, Optional ByVal isTest As Boolean = False, Optional ByVal supressErrors As Boolean = False)
         Try
             'Initialize variables
             If AccountingLinkMain.talreVoConnectionInfo.fullHost <> "https://" Then
@@ -396,7 +396,7 @@ Partial Public Class Common
                 Else
                     Dim str As String
                     str = ""
-                    str = System.Text.Encoding.ASCII.GetString(rhonda.ToArray) 'old format
+                    str = System.Text.Encoding.ASCII.GetString(xmlRequest.ToArray) 'old format
                     str = str.Replace("???", "")
                     write_debug("    XML Request: " & Regex.Replace(str, "<Pass>.*?</Pass>", "<Pass>********</Pass>", RegexOptions.Singleline))
                     result2 = str
@@ -408,11 +408,11 @@ Partial Public Class Common
                 'Try To Connect talreVo API server
                 request = WebRequest.Create(surl)
                 If AccountingLinkMain.V11 = True Then
-                    Dim credenetials2 As New NetworkCredential With {
+                    Dim credentials As New NetworkCredential With {
                                 .UserName = AccountingLinkMain.txt_talrevo_username.Text,
                                 .Password = AccountingLinkMain.txt_talrevo_password.Text
                             }
-                    request.Credentials = credenetials2
+                    request.Credentials = credentials
                 End If
 
                 request.Method = "POST"
