@@ -187,7 +187,7 @@ Partial Public Class AccountingLinkMain
 
             CheckBox11.Checked = True
             btn_toggle_select.Text = "Un-Tick All"
-            toggle_selectall_selectindivdual(True)
+            toggle_selectall_selectindividual(True)
 
             If dgv_view_data.Rows.Count >= scroll_selection Then
                 If scroll_selection >= 1 Then

@@ -489,7 +489,7 @@ Partial Public Class AccountingLinkMain
             btn_toggle_select.Text = "Tick All"
 
             ' Only the un-tick path resets the per-type flags here.
-            toggle_selectall_selectindivdual(False)
+            toggle_selectall_selectindividual(False)
 
         Else
             CheckBox11.Checked = True
@@ -504,7 +504,7 @@ Partial Public Class AccountingLinkMain
     ''' Sets every per-type flag to the same value and switches the tooltips between "select all"
     ''' and "select individual" wording. Always returns True.
     ''' </summary>
-    Public Function toggle_selectall_selectindivdual(Optional onoff As Boolean = True)
+    Public Function toggle_selectall_selectindividual(Optional onoff As Boolean = True)
 
         If onoff = True Then
             Label8.Text = "Select all of:"

@@ -242,7 +242,7 @@ Partial Public Class AccountingLinkMain
             Case MouseButtons.Left
 
                 ' A row index of -1 means the header was clicked. Only the untick path calls
-                ' toggle_selectall_selectindivdual. The tick path only sets CheckBox11 and the
+                ' toggle_selectall_selectindividual. The tick path only sets CheckBox11 and the
                 ' button text. Both paths then recount.
                 If e.RowIndex = -1 And e.ColumnIndex = 2 Then
 
@@ -252,7 +252,7 @@ Partial Public Class AccountingLinkMain
 
                         btn_toggle_select.Text = "Tick All"
 
-                        toggle_selectall_selectindivdual(False)
+                        toggle_selectall_selectindividual(False)
                     Else
                         CheckBox11.Checked = True
                         btn_toggle_select.Text = "Un-Tick All"
@@ -313,7 +313,7 @@ Partial Public Class AccountingLinkMain
         CheckBox11.Checked = True
         btn_toggle_select.Text = "Un-Tick All"
 
-        toggle_selectall_selectindivdual(True)
+        toggle_selectall_selectindividual(True)
 
         Return True
     End Function

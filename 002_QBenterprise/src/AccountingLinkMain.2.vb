@@ -392,15 +392,15 @@ Partial Public Class AccountingLinkMain
                                     End If
                                 ElseIf type = "Bill" Then
                                     If QBHostInfo.CountryMode = "US" Or QBHostInfo.CountryMode = "CA" Then
-                                        reply = reply & "<FullName>" & QBHostInfo.ItemRoundingPurcahse.Name & "</FullName>"
+                                        reply = reply & "<FullName>" & QBHostInfo.ItemRoundingPurchase.Name & "</FullName>"
                                     Else
-                                        reply = reply & "<ListID>" & QBHostInfo.ItemRoundingPurcahse.ListID & "</ListID>"
+                                        reply = reply & "<ListID>" & QBHostInfo.ItemRoundingPurchase.ListID & "</ListID>"
                                     End If
                                 ElseIf type = "VendorCredit" Then
                                     If QBHostInfo.CountryMode = "US" Or QBHostInfo.CountryMode = "CA" Then
-                                        reply = reply & "<FullName>" & QBHostInfo.ItemRoundingPurcahse.Name & "</FullName>"
+                                        reply = reply & "<FullName>" & QBHostInfo.ItemRoundingPurchase.Name & "</FullName>"
                                     Else
-                                        reply = reply & "<ListID>" & QBHostInfo.ItemRoundingPurcahse.ListID & "</ListID>"
+                                        reply = reply & "<ListID>" & QBHostInfo.ItemRoundingPurchase.ListID & "</ListID>"
                                     End If
                                 ElseIf type = "CreditMemo" Then
                                     If QBHostInfo.CountryMode = "US" Or QBHostInfo.CountryMode = "CA" Then
@@ -466,15 +466,15 @@ Partial Public Class AccountingLinkMain
                                     End If
                                 ElseIf type = "Bill" Then
                                     If QBHostInfo.CountryMode = "US" Or QBHostInfo.CountryMode = "CA" Then
-                                        reply = reply & "<FullName>" & QBHostInfo.ItemRoundingPurcahse.Name & "</FullName>"
+                                        reply = reply & "<FullName>" & QBHostInfo.ItemRoundingPurchase.Name & "</FullName>"
                                     Else
-                                        reply = reply & "<ListID>" & QBHostInfo.ItemRoundingPurcahse.ListID & "</ListID>"
+                                        reply = reply & "<ListID>" & QBHostInfo.ItemRoundingPurchase.ListID & "</ListID>"
                                     End If
                                 ElseIf type = "VendorCredit" Then
                                     If QBHostInfo.CountryMode = "US" Or QBHostInfo.CountryMode = "CA" Then
-                                        reply = reply & "<FullName>" & QBHostInfo.ItemRoundingPurcahse.Name & "</FullName>"
+                                        reply = reply & "<FullName>" & QBHostInfo.ItemRoundingPurchase.Name & "</FullName>"
                                     Else
-                                        reply = reply & "<ListID>" & QBHostInfo.ItemRoundingPurcahse.ListID & "</ListID>"
+                                        reply = reply & "<ListID>" & QBHostInfo.ItemRoundingPurchase.ListID & "</ListID>"
                                     End If
                                 ElseIf type = "CreditMemo" Then
                                     If QBHostInfo.CountryMode = "US" Or QBHostInfo.CountryMode = "CA" Then

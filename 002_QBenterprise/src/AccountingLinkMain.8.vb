@@ -367,7 +367,7 @@ Partial Public Class AccountingLinkMain
             QBHostInfo.ItemDefaultPurchase = purchaseItem
             QBHostInfo.ItemDefaultNoTaxPurchase = purchaseItem
             QBHostInfo.ItemRoundingSales = salesItem
-            QBHostInfo.ItemRoundingPurcahse = purchaseItem
+            QBHostInfo.ItemRoundingPurchase = purchaseItem
             QBHostInfo.ItemFreight = purchaseItem
             QBHostInfo.ItemRestock = purchaseItem
             QBHostInfo.ItemCIS = purchaseItem
@@ -397,7 +397,7 @@ Partial Public Class AccountingLinkMain
             QBHostInfo.ItemDefaultPurchase = purchaseItem
             QBHostInfo.ItemDefaultNoTaxPurchase = purchaseItem
             QBHostInfo.ItemRoundingSales = salesItem
-            QBHostInfo.ItemRoundingPurcahse = purchaseItem
+            QBHostInfo.ItemRoundingPurchase = purchaseItem
             QBHostInfo.ItemFreight = purchaseItem
             QBHostInfo.ItemRestock = purchaseItem
             QBHostInfo.ItemCIS = purchaseItem

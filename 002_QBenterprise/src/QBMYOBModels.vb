@@ -78,7 +78,7 @@ Public Class QBHostInfo
     Property ItemRestock As QBXMLItem = Nothing
     Property ItemCIS As QBXMLItem = Nothing
     Property ItemRoundingSales As QBXMLItem = Nothing
-    Property ItemRoundingPurcahse As QBXMLItem = Nothing
+    Property ItemRoundingPurchase As QBXMLItem = Nothing
     Property ItemDefaultSales As QBXMLItem = Nothing
     Property ItemDefaultPurchase As QBXMLItem = Nothing
     Property ItemDefaultNoTaxSales As QBXMLItem = Nothing

@@ -164,7 +164,7 @@ Public Class QBitems
                 Catch ex As Exception
                 End Try
                 Try
-                    QBenterprise.AccountingLinkMain.QBHostInfo.ItemRoundingPurcahse = Me.NonInventoryList(cb_rounding_purchase.SelectedIndex)
+                    QBenterprise.AccountingLinkMain.QBHostInfo.ItemRoundingPurchase = Me.NonInventoryList(cb_rounding_purchase.SelectedIndex)
                     common.iniSave(QBenterprise.AccountingLinkMain.talreVoConnectionInfo.host & "_" & QBenterprise.AccountingLinkMain.talreVoConnectionInfo.selectedCompany, "cb_rounding_purchase", Me.NonInventoryList(cb_rounding_purchase.SelectedIndex).Name)
                 Catch ex As Exception
                 End Try
@@ -707,7 +707,7 @@ Public Class QBitems
                 If storedItem <> "" Then
                     Try
                         cb_rounding_purchase.SelectedItem = storedItem
-                        QBenterprise.AccountingLinkMain.QBHostInfo.ItemRoundingPurcahse = Me.NonInventoryList(cb_rounding_purchase.SelectedIndex)
+                        QBenterprise.AccountingLinkMain.QBHostInfo.ItemRoundingPurchase = Me.NonInventoryList(cb_rounding_purchase.SelectedIndex)
                     Catch ex As Exception
                         ReturnVal = False
                     End Try
@@ -719,7 +719,7 @@ Public Class QBitems
                         ' non-inventory name containing both "adjustment" and "purchase" is taken.
                         If (i.ToLower().Contains("adjustment") And i.ToLower().Contains("purchase")) Then
                             cb_rounding_purchase.SelectedIndex = ii
-                            QBenterprise.AccountingLinkMain.QBHostInfo.ItemRoundingPurcahse = Me.NonInventoryList(cb_rounding_purchase.SelectedIndex)
+                            QBenterprise.AccountingLinkMain.QBHostInfo.ItemRoundingPurchase = Me.NonInventoryList(cb_rounding_purchase.SelectedIndex)
                             found = True
                         End If
                         ii = ii + 1
