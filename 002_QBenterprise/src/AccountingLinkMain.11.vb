@@ -263,17 +263,17 @@ Partial Public Class AccountingLinkMain
 
                         talreVoConnectionInfo.selectedCompanyID = company_ID
                         talreVoConnectionInfo.selectedCompany = company_ID
-                        common.writeLogToTalreVo("", "Info", "talreVo Company Changed", 9, "")
-                        common.writeLogToTalreVo("", "Info", "talreVo Host: " + talreVoConnectionInfo.host, 9, "")
+                        common.writeLogToTalreVo("", "Info", "talreVo Company Changed", AppLogEnum.App_Info_result, "")
+                        common.writeLogToTalreVo("", "Info", "talreVo Host: " + talreVoConnectionInfo.host, AppLogEnum.App_Info_result, "")
                         ' The log line looks up the name by the combo box index, not by i. Any
                         ' failure there is swallowed so the company switch still finishes.
                         Try
-                            common.writeLogToTalreVo("", "Info", "talreVo Company: " + company_Name(cb_talrevo_company.SelectedIndex), 9, "")
+                            common.writeLogToTalreVo("", "Info", "talreVo Company: " + company_Name(cb_talrevo_company.SelectedIndex), AppLogEnum.App_Info_result, "")
                         Catch ex As Exception
 
                         End Try
-                        common.writeLogToTalreVo("", "Info", "talreVo Country: " + talreVoVersion.Country, 9, "")
-                        common.writeLogToTalreVo("", "Info", "talreVo Version: " + talreVoVersion.Gen + "." + talreVoVersion.Minor, 9, "")
+                        common.writeLogToTalreVo("", "Info", "talreVo Country: " + talreVoVersion.Country, AppLogEnum.App_Info_result, "")
+                        common.writeLogToTalreVo("", "Info", "talreVo Version: " + talreVoVersion.Gen + "." + talreVoVersion.Minor, AppLogEnum.App_Info_result, "")
 
                     End If
                     co = co + 1
@@ -297,7 +297,7 @@ Partial Public Class AccountingLinkMain
                         ' application is told to exit. Query_QB_items keeps "false" in that case.
                         Query_QB_items = QBitems.LoadQBItems(False)
                     Catch ex As Exception
-                        common.writeLogToTalreVo("", "Error", "Unable to check for QB Items: " & ex.Message, 0, "")
+                        common.writeLogToTalreVo("", "Error", "Unable to check for QB Items: " & ex.Message, AppLogEnum.Error_Result, "")
                         MessageBox.Show("Unable to check for QB Items: " & ex.Message & " :: Link will now close", "Error", MessageBoxButtons.OK)
                         Application.Exit()
                         Me.Close()
@@ -317,7 +317,7 @@ Partial Public Class AccountingLinkMain
                             QBitems.Show()
                         End If
                     Catch ex As Exception
-                        common.writeLogToTalreVo("", "Error", "Unable to check for QB Items: " & ex.Message, 0, "")
+                        common.writeLogToTalreVo("", "Error", "Unable to check for QB Items: " & ex.Message, AppLogEnum.Error_Result, "")
                         MessageBox.Show("Unable to check for QB Items: " & ex.Message & " :: Link will now close", "Error", MessageBoxButtons.OK)
                         Application.Exit()
                         Me.Close()
@@ -399,7 +399,7 @@ Partial Public Class AccountingLinkMain
         ' returned instead of throwing.
         If errorInfo.isError Then
 
-            common.writeLogToTalreVo("", "", errorInfo.statusMessage & " [" & errorInfo.statusSeverity & " (" & errorInfo.statusCode & ")]", 0, "")
+            common.writeLogToTalreVo("", "", errorInfo.statusMessage & " [" & errorInfo.statusSeverity & " (" & errorInfo.statusCode & ")]", AppLogEnum.Error_Result, "")
             Return Results_List
         End If
         Dim xmlDoc = New XmlDocument()

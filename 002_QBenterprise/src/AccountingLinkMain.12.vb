@@ -35,7 +35,7 @@ Partial Public Class AccountingLinkMain
         If myQBError.isError = True Then
             ' On error nothing is parsed; the message is logged with its severity and code, and an
             ' empty list is returned.
-            common.writeLogToTalreVo("", "", myQBError.statusMessage & " [" & myQBError.statusSeverity & " (" & myQBError.statusCode & ")]", 0, "")
+            common.writeLogToTalreVo("", "", myQBError.statusMessage & " [" & myQBError.statusSeverity & " (" & myQBError.statusCode & ")]", AppLogEnum.Error_Result, "")
         Else
             Dim xmlDoc As XmlDocument = New XmlDocument()
             xmlDoc.LoadXml(myQBReply)
@@ -331,7 +331,7 @@ Partial Public Class AccountingLinkMain
         Dim myQBError As QBErrorInfo = getQBError("EmployeeQueryRs", myQBReply)
         If myQBError.isError = True Then
             ' On error nothing is parsed; the message is logged and an empty list is returned.
-            common.writeLogToTalreVo("", "", myQBError.statusMessage & " [" & myQBError.statusSeverity & " (" & myQBError.statusCode & ")]", 0, "")
+            common.writeLogToTalreVo("", "", myQBError.statusMessage & " [" & myQBError.statusSeverity & " (" & myQBError.statusCode & ")]", AppLogEnum.Error_Result, "")
         Else
             Dim xmlDoc As XmlDocument = New XmlDocument()
             xmlDoc.LoadXml(myQBReply)

@@ -181,7 +181,7 @@ Partial Public Class AccountingLinkMain
                 Dim this_text As String = "Employee: " & thisEmployee.EmployeeName & " - Successful. "
                 initial_import_progress.AppendText(this_text & vbNewLine)
 
-                common.writeLogToTalreVo(thisEmployee.EmployeeName, "Initial Import", this_text, 1, "")
+                common.writeLogToTalreVo(thisEmployee.EmployeeName, "Initial Import", this_text, AppLogEnum.Success_Result, "")
 
             Else
                 If debug = True Then
@@ -189,12 +189,12 @@ Partial Public Class AccountingLinkMain
                 End If
 
                 txttoadd = "Error getting response from talreVo: No Response Returned"
-                common.writeLogToTalreVo("", "Error", txttoadd, 0, "")
+                common.writeLogToTalreVo("", "Error", txttoadd, AppLogEnum.Error_Result, "")
 
                 Dim this_text As String = "ERROR Employee: " & thisEmployee.EmployeeName & " - NOT Successful. "
                 initial_import_progress.AppendText(this_text & vbNewLine)
 
-                common.writeLogToTalreVo(thisEmployee.EmployeeName, "Initial Import", this_text, 3, "")
+                common.writeLogToTalreVo(thisEmployee.EmployeeName, "Initial Import", this_text, AppLogEnum.Failed_Result, "")
 
             End If
 
@@ -299,7 +299,7 @@ Partial Public Class AccountingLinkMain
                 Dim txt_append As String = "ERROR: Employee: " & thisEmployee.EmployeeName & " - Not Successful. " & tmpErrMsg
                 initial_import_progress.AppendText(txt_append & vbNewLine)
 
-                common.writeLogToTalreVo(thisEmployee.EmployeeName, "Initial Import", txt_append, 3, "")
+                common.writeLogToTalreVo(thisEmployee.EmployeeName, "Initial Import", txt_append, AppLogEnum.Failed_Result, "")
                 common.write_importlog(txt_append)
 
             Else
@@ -317,7 +317,7 @@ Partial Public Class AccountingLinkMain
                 Dim txt_append As String = "Employee: " & thisEmployee.EmployeeName & " - Successful. "
                 initial_import_progress.AppendText(txt_append & vbNewLine)
 
-                common.writeLogToTalreVo(thisEmployee.EmployeeName, "Initial Import", txt_append, 1, "")
+                common.writeLogToTalreVo(thisEmployee.EmployeeName, "Initial Import", txt_append, AppLogEnum.Success_Result, "")
 
                 totalEmployeesExported += 1
 
@@ -403,7 +403,7 @@ Partial Public Class AccountingLinkMain
 
             If responseFromServer = "" Then
                 txttoadd = "Error getting response from talreVo: No Response Returned"
-                common.writeLogToTalreVo("", "Error", txttoadd, 0, "")
+                common.writeLogToTalreVo("", "Error", txttoadd, AppLogEnum.Error_Result, "")
                 failure = " " & txttoadd
             ElseIf common.parseError(responseFromServer) Then
                 failure = " " & txttoadd
@@ -464,10 +464,10 @@ Partial Public Class AccountingLinkMain
         If failure = "" Then
             totalExported += 1
             this_text = kind & ": " & contactName & " - Successful. "
-            common.writeLogToTalreVo(contactName, "Initial Import", this_text, 1, "")
+            common.writeLogToTalreVo(contactName, "Initial Import", this_text, AppLogEnum.Success_Result, "")
         Else
             this_text = "ERROR: " & kind & ": " & contactName & " - Not Successful." & failure
-            common.writeLogToTalreVo(contactName, "Initial Import", this_text, 3, "")
+            common.writeLogToTalreVo(contactName, "Initial Import", this_text, AppLogEnum.Failed_Result, "")
             common.write_importlog(this_text)
         End If
         initial_import_progress.AppendText(this_text & vbNewLine)
@@ -493,7 +493,7 @@ Partial Public Class AccountingLinkMain
                 initial_import_progress.AppendText(txttoadd & vbNewLine)
 
                 Dim logTxt As String = "Initial Import: " & txttoadd
-                common.writeLogToTalreVo(thisRecord.Name, "QuickBooks Client", logTxt, 1, "")
+                common.writeLogToTalreVo(thisRecord.Name, "QuickBooks Client", logTxt, AppLogEnum.Success_Result, "")
                 common.write_importlog(txttoadd)
             Else
 
@@ -501,7 +501,7 @@ Partial Public Class AccountingLinkMain
                 initial_import_progress.AppendText(txttoadd & vbNewLine)
 
                 Dim logTxt As String = "Initial Import: " & txttoadd
-                common.writeLogToTalreVo(thisRecord.Name, "QuickBooks Client", logTxt, 3, "")
+                common.writeLogToTalreVo(thisRecord.Name, "QuickBooks Client", logTxt, AppLogEnum.Failed_Result, "")
                 common.write_importlog(txttoadd)
             End If
         Else
@@ -541,7 +541,7 @@ Partial Public Class AccountingLinkMain
                 initial_import_progress.AppendText(txttoadd & vbNewLine)
 
                 Dim logTxt As String = "Initial Import: " & txttoadd
-                common.writeLogToTalreVo(thisRecord.Name, "QuickBooks Supplier", logTxt, 1, "")
+                common.writeLogToTalreVo(thisRecord.Name, "QuickBooks Supplier", logTxt, AppLogEnum.Success_Result, "")
                 common.write_importlog(txttoadd)
             Else
 
@@ -549,7 +549,7 @@ Partial Public Class AccountingLinkMain
                 initial_import_progress.AppendText(txttoadd & vbNewLine)
 
                 Dim logTxt As String = "Initial Import: " & txttoadd
-                common.writeLogToTalreVo(thisRecord.Name, "QuickBooks Supplier", logTxt, 3, "")
+                common.writeLogToTalreVo(thisRecord.Name, "QuickBooks Supplier", logTxt, AppLogEnum.Failed_Result, "")
                 common.write_importlog(txttoadd)
             End If
         Else
@@ -588,7 +588,7 @@ Partial Public Class AccountingLinkMain
                 initial_import_progress.AppendText(txttoadd & vbNewLine)
 
                 Dim logTxt As String = "Initial Import: " & txttoadd
-                common.writeLogToTalreVo(thisRecord.Name, "QuickBooks Employee", logTxt, 1, "")
+                common.writeLogToTalreVo(thisRecord.Name, "QuickBooks Employee", logTxt, AppLogEnum.Success_Result, "")
                 common.write_importlog(txttoadd)
             Else
 
@@ -596,7 +596,7 @@ Partial Public Class AccountingLinkMain
                 initial_import_progress.AppendText(txttoadd & vbNewLine)
 
                 Dim logTxt As String = "Initial Import: " & txttoadd
-                common.writeLogToTalreVo(thisRecord.Name, "QuickBooks Employee", logTxt, 3, "")
+                common.writeLogToTalreVo(thisRecord.Name, "QuickBooks Employee", logTxt, AppLogEnum.Failed_Result, "")
                 common.write_importlog(txttoadd)
             End If
         Else

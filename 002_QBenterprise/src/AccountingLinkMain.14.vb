@@ -258,7 +258,7 @@ Partial Public Class AccountingLinkMain
                                 output = searchClient(item)
                                 If Not String.IsNullOrEmpty(output) Then
                                     InsertClientstoQB = False
-                                    common.writeLogToTalreVo(item.AccRecContactName, "Initial Import", "Skipping: Client found in talreVo (ID: CLI" & output & ")", 2, "")
+                                    common.writeLogToTalreVo(item.AccRecContactName, "Initial Import", "Skipping: Client found in talreVo (ID: CLI" & output & ")", AppLogEnum.Warning_Result, "")
                                     initial_import_progress.AppendText("Skipping: Client '" & item.AccRecContactName & "' found in talreVo (ID: " & output & ")" & vbNewLine)
                                 End If
                             End If
@@ -269,7 +269,7 @@ Partial Public Class AccountingLinkMain
                             End If
                         Catch ex As Exception
                             txttoadd = ex.Message
-                            common.writeLogToTalreVo(item.AccRecContactName, "QB Customer", txttoadd, 3, "")
+                            common.writeLogToTalreVo(item.AccRecContactName, "QB Customer", txttoadd, AppLogEnum.Failed_Result, "")
                             initial_import_progress.AppendText(">> Customer: " & item.AccRecContactName & " - Failed <<" & vbNewLine)
                         End Try
                     Next
@@ -302,7 +302,7 @@ Partial Public Class AccountingLinkMain
                                 output = searchSupplier(item)
                                 If Not String.IsNullOrEmpty(output) Then
                                     insertSupplierstoQB = False
-                                    common.writeLogToTalreVo(item.AccPayContactName, "Initial Import", "Skipping: Supplier found in talreVo (ID: SUP" & output & ")", 2, "")
+                                    common.writeLogToTalreVo(item.AccPayContactName, "Initial Import", "Skipping: Supplier found in talreVo (ID: SUP" & output & ")", AppLogEnum.Warning_Result, "")
                                     initial_import_progress.AppendText("Skipping: Supplier '" & item.AccPayContactName & "' found in talreVo (ID: " & output & ")" & vbNewLine)
                                 End If
                             End If
@@ -312,7 +312,7 @@ Partial Public Class AccountingLinkMain
                             End If
                         Catch ex As Exception
                             txttoadd = ex.Message
-                            common.writeLogToTalreVo(item.AccPayContactName, "QB Supplier", txttoadd, 3, "")
+                            common.writeLogToTalreVo(item.AccPayContactName, "QB Supplier", txttoadd, AppLogEnum.Failed_Result, "")
                             initial_import_progress.AppendText(">> Supplier: " & item.AccPayContactName & " - Failed <<" & vbNewLine)
                         End Try
                     Next
@@ -342,7 +342,7 @@ Partial Public Class AccountingLinkMain
                                 output = searchEmployee(item)
                                 If Not String.IsNullOrEmpty(output) Then
                                     insertEmployeestoQB = False
-                                    common.writeLogToTalreVo(item.EmployeeName, "Initial Import", "Skipping: Employee found in talreVo (ID: EMP" & output & ")", 2, "")
+                                    common.writeLogToTalreVo(item.EmployeeName, "Initial Import", "Skipping: Employee found in talreVo (ID: EMP" & output & ")", AppLogEnum.Warning_Result, "")
                                     initial_import_progress.AppendText("Skipping: Employee '" & item.EmployeeName & "' found in talreVo (ID: " & output & ")" & vbNewLine)
                                 End If
                             End If
@@ -352,7 +352,7 @@ Partial Public Class AccountingLinkMain
                             End If
                         Catch ex As Exception
                             txttoadd = ex.Message
-                            common.writeLogToTalreVo(item.EmployeeName, "QuickBooks Employee", txttoadd, 3, "")
+                            common.writeLogToTalreVo(item.EmployeeName, "QuickBooks Employee", txttoadd, AppLogEnum.Failed_Result, "")
                             initial_import_progress.AppendText(">> Employee: " & item.EmployeeName & " - Failed <<" & vbNewLine)
                         End Try
                     Next
@@ -486,18 +486,18 @@ Partial Public Class AccountingLinkMain
                         counter += 1
                         lbl_clients_loaded.Text = "Skipping " & counter.ToString & " of " & client_count.ToString
 
-                        common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", "Skipping", 1, "")
+                        common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", "Skipping", AppLogEnum.Success_Result, "")
                         Application.DoEvents()
                         If debug Then
                             txttoadd = "Never Export"
                             common.write_debug(txttoadd)
-                            common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", txttoadd, 10, "")
+                            common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", txttoadd, AppLogEnum.Default_result, "")
                         End If
                         If cb_testmode.Checked Then
                             If debug Then
                                 txttoadd = "TEST MODE - RECORD NOT FLAGGED"
                                 common.write_debug(txttoadd)
-                                common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", txttoadd, 10, "")
+                                common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", txttoadd, AppLogEnum.Default_result, "")
                             End If
                             export = False
                         Else
@@ -511,7 +511,7 @@ Partial Public Class AccountingLinkMain
                             If debug Then
                                 txttoadd = "Exporting Client " & clientName & " " & recordNumber
                                 common.write_debug(txttoadd)
-                                common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", txttoadd, 10, "")
+                                common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", txttoadd, AppLogEnum.Default_result, "")
                             End If
                             Application.DoEvents()
 
@@ -535,9 +535,9 @@ Partial Public Class AccountingLinkMain
                             QBResponse = getQBReply(XMLString, False)
                             Dim qberr As QBErrorInfo = getQBError(If(client_exists.Exists, "CustomerModRs", "CustomerAddRs"), QBResponse)
                             If qberr.isError Then
-                                common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", "Not Exported into QuickBooks : " & qberr.statusMessage, 3, "")
+                                common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", "Not Exported into QuickBooks : " & qberr.statusMessage, AppLogEnum.Failed_Result, "")
                             Else
-                                common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", "Exported into QuickBooks", 1, "")
+                                common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", "Exported into QuickBooks", AppLogEnum.Success_Result, "")
                             End If
 
                             ' In test mode the customer is still sent to the accounting file. Only
@@ -546,7 +546,7 @@ Partial Public Class AccountingLinkMain
                                 If debug Then
                                     txttoadd = "TEST MODE - RECORD NOT FLAGGED"
                                     common.write_debug(txttoadd)
-                                    common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", txttoadd, 10, "")
+                                    common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", txttoadd, AppLogEnum.Default_result, "")
                                 End If
                                 export = False
                             Else
@@ -580,7 +580,7 @@ Partial Public Class AccountingLinkMain
 
             Catch ex As Exception
                 txttoadd = "Error Posting Client " & clientName & ": " & ex.Message
-                common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", txttoadd, 3, "")
+                common.writeLogToTalreVo(clientName & " - " & recordNumber, "Client", txttoadd, AppLogEnum.Failed_Result, "")
                 ' Any caught error leaves the count at 1 or more, which turns the label red.
                 lbl_clients_error.Text += 1
                 If debug Then common.write_debug("An Error occured: " & ex.Message)
@@ -593,7 +593,7 @@ Partial Public Class AccountingLinkMain
         Next
 
         ' Written even when the loop was stopped early.
-        common.writeLogToTalreVo("", "Info", "Finished sending Clients at " & Now.ToString, 9, "")
+        common.writeLogToTalreVo("", "Info", "Finished sending Clients at " & Now.ToString, AppLogEnum.App_Info_result, "")
 
 
         If debug Then common.write_debug("------------------------------")

@@ -108,14 +108,14 @@ Partial Public Class AccountingLinkMain
                         ' billCount. Rows with neither box ticked are not counted.
                         ProgressCount = ProgressCount + 1
                         lbl_loaded.Text = "Skipping " & ProgressCount.ToString & " of " & billCount.ToString
-                        writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, "Skipping", 1, "")
+                        writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, "Skipping", AppLogEnum.Success_Result, "")
                         ' DoEvents lets queued UI events run between records, so label updates
                         ' show and a change to stopme can be seen before the next row.
                         System.Windows.Forms.Application.DoEvents()
                         If debug = True Then
                             txttoadd = "Never Export"
                             write_debug(txttoadd)
-                            writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 10, "")
+                            writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, AppLogEnum.Default_result, "")
                         End If
                         ' In test mode nothing is flagged, even for skipped rows. The Skipping log
                         ' entry above is still written.
@@ -124,7 +124,7 @@ Partial Public Class AccountingLinkMain
                             If debug = True Then
                                 txttoadd = "TEST MODE - RECORD NOT FLAGGED"
                                 write_debug(txttoadd)
-                                writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 10, "")
+                                writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, AppLogEnum.Default_result, "")
                             End If
                         Else
                             flagme = True
@@ -137,7 +137,7 @@ Partial Public Class AccountingLinkMain
                         If debug = True Then
                             txttoadd = "Exporting"
                             write_debug(txttoadd & " " & ScriptCode & " " & ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")")
-                            writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 10, "")
+                            writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, AppLogEnum.Default_result, "")
                         End If
                         System.Windows.Forms.Application.DoEvents()
 
@@ -160,7 +160,7 @@ Partial Public Class AccountingLinkMain
                             ' Success is decided only by finding statusCode="0" in the raw reply
                             ' text. Any other status takes the error branch.
                             If txtresult.Contains("statusCode=""0""") Then
-                                If debug = True Then writeLogToTalreVo("", "Debug", ScriptCode & " #" & ContractorInv_ID & " Inc Amount:" & CDbl(contractorInvResult.AmountIncTax), 10, "")
+                                If debug = True Then writeLogToTalreVo("", "Debug", ScriptCode & " #" & ContractorInv_ID & " Inc Amount:" & CDbl(contractorInvResult.AmountIncTax), AppLogEnum.Default_result, "")
                                 If talreVoVersion.Country = "United Kingdom" And contractorInvResult.hasCIS Then
                                     Dim cisAmount As Decimal = 0
                                     For Each cisTax As CISTaxBreakdown In contractorInvResult.CISTaxBreakdown
@@ -197,7 +197,7 @@ Partial Public Class AccountingLinkMain
                                     lbl_error.BackColor = Color.Silver
                                 End If
                                 flagme = False
-                                writeLogToTalreVo(ContractorInv_ID, ScriptCode, qbError.statusSeverity.ToUpper & " - (" & qbError.statusCode & ")" & qbError.statusMessage, 3, "")
+                                writeLogToTalreVo(ContractorInv_ID, ScriptCode, qbError.statusSeverity.ToUpper & " - (" & qbError.statusCode & ")" & qbError.statusMessage, AppLogEnum.Failed_Result, "")
                             End If
                         Else
                             ' An existing bill is logged at level 2 and never re-sent. It is
@@ -205,7 +205,7 @@ Partial Public Class AccountingLinkMain
                             ' unflagged and is found as a duplicate again on every later run.
                             txttoadd = "[Duplicate Record found in QuickBooks]"
 
-                            writeLogToTalreVo(ContractorInv_ID, ScriptCode, txttoadd, 2, "")
+                            writeLogToTalreVo(ContractorInv_ID, ScriptCode, txttoadd, AppLogEnum.Warning_Result, "")
                             txtresult = "statusCode=" & Chr(34) & "0" & Chr(34)
                             If cb_flagondup.Checked = True Then
                                 flagme = True
@@ -236,9 +236,9 @@ Partial Public Class AccountingLinkMain
                             ' A warning on a flagged record is logged at level 6, and any other
                             ' warning at level 7. Neither is counted as an error.
                             If warning_msg("Flagged") = "1" Then
-                                writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), 6, "")
+                                writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), AppLogEnum.Flag_Success, "")
                             Else
-                                writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), 7, "")
+                                writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), AppLogEnum.Flag_Failed, "")
                             End If
                             If debug = True Then write_debug(ContractorInv_Name & " " & warning_msg("Warning"))
                         End If
@@ -265,9 +265,9 @@ Partial Public Class AccountingLinkMain
                     End If
                     If warning_msg("Warning") <> "" Then
                         If warning_msg("Flagged") = "1" Then
-                            writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), 6, "")
+                            writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), AppLogEnum.Flag_Success, "")
                         Else
-                            writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), 7, "")
+                            writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, warning_msg("Warning"), AppLogEnum.Flag_Failed, "")
                         End If
                         If debug = True Then write_debug(ContractorInv_Name & " " & warning_msg("Warning"))
                     End If
@@ -677,10 +677,10 @@ Partial Public Class AccountingLinkMain
                     ' receipt number. Detail, when present, follows after a single space.
                     If detail_msg = "" Then
                         txttoadd = "Error Posting: " & OEString
-                        writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 3, "")
+                        writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, AppLogEnum.Failed_Result, "")
                     Else
                         txttoadd = "Error Posting: " & OEString & " " & detail_msg
-                        writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, 3, "")
+                        writeLogToTalreVo(ContractorInv_ID & " (" & kind & " Invoice ID: " & receiptno & ")", ScriptCode, txttoadd, AppLogEnum.Failed_Result, "")
                     End If
 
                     ' Every ODBC error that is not one of the two warnings increases the
@@ -699,7 +699,7 @@ Partial Public Class AccountingLinkMain
                 ' record number only and counted as an error. If it occurs before the flag step,
                 ' the record is not marked as sent.
                 txttoadd = "Error Posting: " & s_e.Message
-                writeLogToTalreVo(ContractorInv_ID, ScriptCode, txttoadd, 3, "")
+                writeLogToTalreVo(ContractorInv_ID, ScriptCode, txttoadd, AppLogEnum.Failed_Result, "")
 
                 lbl_error.Text = lbl_error.Text + 1
                 If CDbl(lbl_error.Text) >= 1 Then
@@ -710,7 +710,7 @@ Partial Public Class AccountingLinkMain
             End Try
         Next
         ' Written once after the loop, whether the run finished or was stopped.
-        writeLogToTalreVo("", "Info", "Finished sending " & kind & " Invoices and Credits at " & Now.ToString, 9, "")
+        writeLogToTalreVo("", "Info", "Finished sending " & kind & " Invoices and Credits at " & Now.ToString, AppLogEnum.App_Info_result, "")
     End Sub
 
 

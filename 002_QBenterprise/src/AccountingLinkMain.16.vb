@@ -101,14 +101,14 @@ Partial Public Class AccountingLinkMain
                     ' Rows already sent stay flagged, and the monthly CSV is still written below.
                     exists = getQBInventoryJournal(inventoryJournalResult.JournalNoString)
                     If exists.isError = True Then
-                        common.writeLogToTalreVo(inventoryJournalResult.JournalNoString, "Inventory Journal", "Inventory Journal Not Posted", 3, "")
+                        common.writeLogToTalreVo(inventoryJournalResult.JournalNoString, "Inventory Journal", "Inventory Journal Not Posted", AppLogEnum.Failed_Result, "")
                         Exit For
                     End If
                     If exists.Exists = False Then
                         reply = getQBReply(common.generateQBXML(Of QBXMLInventoryJournal)(inventoryJournal, "JournalEntryAdd"), False)
                     Else
                         txttoadd = "[Duplicate Record found in QuickBooks]"
-                        common.writeLogToTalreVo(inventoryJournalResult.JournalNoString, "Inventory Journal", txttoadd, 2, "")
+                        common.writeLogToTalreVo(inventoryJournalResult.JournalNoString, "Inventory Journal", txttoadd, AppLogEnum.Warning_Result, "")
                         ' A duplicate is treated as a success reply, so it goes through the
                         ' success branch below. In test mode that branch clears flag;
                         ' otherwise the value chosen here is kept.
@@ -157,7 +157,7 @@ Partial Public Class AccountingLinkMain
                         End If
 
                         flag = False
-                        common.writeLogToTalreVo(inventoryJournalResult.JournalNoString, "Inventory Journal", err.statusSeverity.ToUpper + " - (" + err.statusCode + ")" + err.statusMessage, 3, "")
+                        common.writeLogToTalreVo(inventoryJournalResult.JournalNoString, "Inventory Journal", err.statusSeverity.ToUpper + " - (" + err.statusCode + ")" + err.statusMessage, AppLogEnum.Failed_Result, "")
                     End If
 
 
@@ -189,7 +189,7 @@ Partial Public Class AccountingLinkMain
 
             Catch ex As Exception
                 txttoadd = "Error Posting: " + ex.Message
-                common.writeLogToTalreVo(ID, "Inventory Journal", txttoadd, 3, "")
+                common.writeLogToTalreVo(ID, "Inventory Journal", txttoadd, AppLogEnum.Failed_Result, "")
 
                 lbl_inventory_error.Text = lbl_inventory_error.Text + 1
                 If lbl_inventory_error.Text >= 1 Then
@@ -210,7 +210,7 @@ Partial Public Class AccountingLinkMain
         save_inv_journal()
 
 
-        common.writeLogToTalreVo("", "Info", "Finished sending Inventory Journals at " & Now.ToString, 9, "")
+        common.writeLogToTalreVo("", "Info", "Finished sending Inventory Journals at " & Now.ToString, AppLogEnum.App_Info_result, "")
 
     End Sub
     ''' <summary>

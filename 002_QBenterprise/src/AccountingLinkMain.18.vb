@@ -41,7 +41,7 @@ Partial Public Class AccountingLinkMain
             Try
                 HOLD = QBitems.LoadQBItems(False)
             Catch ex As Exception
-                common.writeLogToTalreVo("", "Error", "Unable to check for QB Items: " & ex.Message, 0, "")
+                common.writeLogToTalreVo("", "Error", "Unable to check for QB Items: " & ex.Message, AppLogEnum.Error_Result, "")
                 MessageBox.Show("Unable to check for QB Items: " & ex.Message & " :: Link will now close", "Error", MessageBoxButtons.OK)
                 Application.Exit()
                 Me.Close()
@@ -58,7 +58,7 @@ Partial Public Class AccountingLinkMain
                     Exit Sub
                 End If
             Catch ex As Exception
-                common.writeLogToTalreVo("", "Error", "Unable to check for QB Items: " & ex.Message, 0, "")
+                common.writeLogToTalreVo("", "Error", "Unable to check for QB Items: " & ex.Message, AppLogEnum.Error_Result, "")
                 MessageBox.Show("Unable to check for QB Items: " & ex.Message & " :: Link will now close", "Error", MessageBoxButtons.OK)
                 Application.Exit()
                 Me.Close()
@@ -137,7 +137,7 @@ Partial Public Class AccountingLinkMain
 
                     MsgBox("No companies returned. Please call Northwind support.")
                     txttoadd = "No companies returned."
-                    common.writeLogToTalreVo("", "Error", txttoadd, 0, "")
+                    common.writeLogToTalreVo("", "Error", txttoadd, AppLogEnum.Error_Result, "")
                     If debug = True Then
                         common.write_debug("No companies returned. Please call Northwind support.")
                     End If
@@ -145,7 +145,7 @@ Partial Public Class AccountingLinkMain
                 ElseIf InStr(TEST_RESPONSE, "Account details specified are incorrect") Then
                     MsgBox("Incorrect username/password specified." & vbCrLf & "Please go to the Setup tab and re-type your talreVo username and password, then save your settings.")
                     txttoadd = "Account details specified are incorrect"
-                    common.writeLogToTalreVo("", "Error", txttoadd, 0, "")
+                    common.writeLogToTalreVo("", "Error", txttoadd, AppLogEnum.Error_Result, "")
                     If debug = True Then
                         common.write_debug("Communications check with talreVo Failed - Incorrect username/password specified.")
                     End If
@@ -188,7 +188,7 @@ Partial Public Class AccountingLinkMain
         If company_ID = "Multiples" Then
             MsgBox("You must choose a talreVo company on the main page first.")
             txttoadd = "Warning: You must choose a talreVo company on the main page first."
-            common.writeLogToTalreVo("", "Warning", txttoadd, 2, "")
+            common.writeLogToTalreVo("", "Warning", txttoadd, AppLogEnum.Warning_Result, "")
             btn_post_data.Enabled = True
             btn_load_data.Enabled = True
             btn_search_data.Enabled = True
@@ -270,7 +270,7 @@ Partial Public Class AccountingLinkMain
         End If
 
         txttoadd = "Total of " & Search_Data.datatotalcount.ToString & " records found"
-        common.writeLogToTalreVo("", "Info", txttoadd, 9, "")
+        common.writeLogToTalreVo("", "Info", txttoadd, AppLogEnum.App_Info_result, "")
 
         ProgressBar1.Maximum = Search_Data.datatotalcount
         lbl_data_found.Visible = True
@@ -472,7 +472,7 @@ Partial Public Class AccountingLinkMain
             Label6.Visible = True
             value = "true"
 
-            common.writeLogToTalreVo("", "Info", "Proxy Settings Turned On", 9, "")
+            common.writeLogToTalreVo("", "Info", "Proxy Settings Turned On", AppLogEnum.App_Info_result, "")
 
         Else
             txt_proxy.Visible = False
@@ -485,7 +485,7 @@ Partial Public Class AccountingLinkMain
             Label6.Visible = False
             value = "false"
 
-            common.writeLogToTalreVo("", "Info", "Proxy Settings Turned Off", 9, "")
+            common.writeLogToTalreVo("", "Info", "Proxy Settings Turned Off", AppLogEnum.App_Info_result, "")
 
         End If
 

@@ -427,12 +427,12 @@ Partial Public Class AccountingLinkMain
                                 reply = getQBReply(reply, False)
                                 Dim returnData As QBErrorInfo = getQBError(type & "ModRs", reply)
                                 If returnData.isError Then
-                                    common.writeLogToTalreVo("", type & " Adjustment", "Adjustment of " & type & " " & invoice & " by " & taxvar * -1 & " failed: " & returnData.statusMessage & " [" & returnData.statusSeverity & " (" & returnData.statusCode & ")]", 3)
+                                    common.writeLogToTalreVo("", type & " Adjustment", "Adjustment of " & type & " " & invoice & " by " & taxvar * -1 & " failed: " & returnData.statusMessage & " [" & returnData.statusSeverity & " (" & returnData.statusCode & ")]", AppLogEnum.Failed_Result)
                                     ' Returning here stops at the first failed adjustment, and any
                                     ' further matching document is left unadjusted.
                                     Return "nai"
                                 Else
-                                    common.writeLogToTalreVo("", type & " Adjustment", type & " " & invoice & " Adjusted by " & taxvar * -1, 1)
+                                    common.writeLogToTalreVo("", type & " Adjustment", type & " " & invoice & " Adjusted by " & taxvar * -1, AppLogEnum.Success_Result)
                                 End If
                             ElseIf taxvar < 0 Then
 
@@ -499,10 +499,10 @@ Partial Public Class AccountingLinkMain
                                 reply = getQBReply(reply, False)
                                 Dim returnData As QBErrorInfo = getQBError(type & "ModRs", reply)
                                 If returnData.isError Then
-                                    common.writeLogToTalreVo("", type & " Adjustment", "Adjustment of " & type & " " & invoice & " by " & Math.Abs(taxvar) & " failed: " & returnData.statusMessage & " [" & returnData.statusSeverity & " (" & returnData.statusCode & ")]", 3)
+                                    common.writeLogToTalreVo("", type & " Adjustment", "Adjustment of " & type & " " & invoice & " by " & Math.Abs(taxvar) & " failed: " & returnData.statusMessage & " [" & returnData.statusSeverity & " (" & returnData.statusCode & ")]", AppLogEnum.Failed_Result)
                                     Return "nai"
                                 Else
-                                    common.writeLogToTalreVo("", type & " Adjustment", type & " " & invoice & " Adjusted by " & taxvar * -1, 1)
+                                    common.writeLogToTalreVo("", type & " Adjustment", type & " " & invoice & " Adjusted by " & taxvar * -1, AppLogEnum.Success_Result)
                                 End If
                             End If
 
@@ -517,7 +517,7 @@ Partial Public Class AccountingLinkMain
 
         Catch e As Exception
             txttoadd = "Error trying to resolve the TXN of the " & type & ": " & e.Message
-            common.writeLogToTalreVo("", "Invoice", txttoadd, 3)
+            common.writeLogToTalreVo("", "Invoice", txttoadd, AppLogEnum.Failed_Result)
             If debug = True Then common.write_debug("An exception error occured when trying to resolve the TXN of the " & type & ": " & e.Message)
             ' Any exception returns "error", for example a reply that is not XML, a missing
             ' RefNumber or TxnID node, or an amount CDbl cannot convert.
@@ -554,7 +554,7 @@ Partial Public Class AccountingLinkMain
         ' When the query itself reports an error, it is logged and an empty record is returned
         ' without attempting the add.
         If returnData.isError Then
-            common.writeLogToTalreVo("", "", returnData.statusMessage & " [" & returnData.statusSeverity & " (" & returnData.statusCode & ")]", 0)
+            common.writeLogToTalreVo("", "", returnData.statusMessage & " [" & returnData.statusSeverity & " (" & returnData.statusCode & ")]", AppLogEnum.Error_Result)
         Else
             Dim xmlDoc As XmlDocument = New XmlDocument
             xmlDoc.LoadXml(reply)
@@ -590,7 +590,7 @@ Partial Public Class AccountingLinkMain
                 ' A failed add is logged but the reply is still parsed. With no VendorTypeRet in
                 ' it, ListID stays empty and Exists stays False.
                 If returnData.isError Then
-                    common.writeLogToTalreVo("", "", returnData.statusMessage & " [" & returnData.statusSeverity & " (" & returnData.statusCode & ")]", 0)
+                    common.writeLogToTalreVo("", "", returnData.statusMessage & " [" & returnData.statusSeverity & " (" & returnData.statusCode & ")]", AppLogEnum.Error_Result)
                 End If
 
                 ' There is no Try in this function, so a reply that is not XML throws to the

@@ -38,7 +38,7 @@ Partial Public Class AccountingLinkMain
         Dim resp As String = getQBReply(outputXML, False)
         Dim errorCheck As QBErrorInfo = getQBError("TermsQueryRs", resp)
         If errorCheck.isError Then
-            common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", 0, "")
+            common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", AppLogEnum.Error_Result, "")
             Exit Sub
         End If
 
@@ -138,7 +138,7 @@ Partial Public Class AccountingLinkMain
         Dim resp As String = getQBReply(outputXML, False)
         Dim errorCheck As QBErrorInfo = getQBError("CurrencyQueryRs", resp)
         If errorCheck.isError Then
-            common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", 0, "")
+            common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", AppLogEnum.Error_Result, "")
             Exit Sub
         End If
 
@@ -202,7 +202,7 @@ Partial Public Class AccountingLinkMain
         ' A "Warn" severity still ends with Exists = False but is not logged. Only more severe
         ' errors reach the log.
         If errorCheck.isError And errorCheck.statusSeverity <> "Warn" Then
-            common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", 0, "")
+            common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", AppLogEnum.Error_Result, "")
             recordInfo.Exists = False
             Return recordInfo
         ElseIf errorCheck.isError Then
@@ -345,7 +345,7 @@ Partial Public Class AccountingLinkMain
             Next
 
         Catch e As Exception
-            common.writeLogToTalreVo("", "Error", e.Message, 0, "")
+            common.writeLogToTalreVo("", "Error", e.Message, AppLogEnum.Error_Result, "")
             recordInfo.isError = True
             Return recordInfo
         End Try
@@ -382,7 +382,7 @@ Partial Public Class AccountingLinkMain
                 ' With isDupCheck True the error is not logged, but isError and Exists are set the
                 ' same way.
                 If isDupCheck = False Then
-                    common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", 0, "")
+                    common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", AppLogEnum.Error_Result, "")
                 End If
                 Return recordInfo
             End If
@@ -419,7 +419,7 @@ Partial Public Class AccountingLinkMain
                 recordInfo.Exists = True
             Next
         Catch e As Exception
-            common.writeLogToTalreVo("", "Error", e.Message, 0, "")
+            common.writeLogToTalreVo("", "Error", e.Message, AppLogEnum.Error_Result, "")
             recordInfo.isError = True
             Return recordInfo
         End Try
@@ -456,7 +456,7 @@ Partial Public Class AccountingLinkMain
                 ' With isDupCheck True the error is not logged, but isError and Exists are set the
                 ' same way.
                 If isDupCheck = False Then
-                    common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", 0, "")
+                    common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", AppLogEnum.Error_Result, "")
                 End If
                 Return recordInfo
             End If
@@ -491,7 +491,7 @@ Partial Public Class AccountingLinkMain
                 recordInfo.Exists = True
             Next
         Catch e As Exception
-            common.writeLogToTalreVo("", "Error", e.Message, 0, "")
+            common.writeLogToTalreVo("", "Error", e.Message, AppLogEnum.Error_Result, "")
             recordInfo.isError = True
             Return recordInfo
         End Try
@@ -559,7 +559,7 @@ Partial Public Class AccountingLinkMain
                 recordInfo.Exists = True
             Next
         Catch e As Exception
-            common.writeLogToTalreVo("", "Error", e.Message, 0, "")
+            common.writeLogToTalreVo("", "Error", e.Message, AppLogEnum.Error_Result, "")
             recordInfo.isError = True
             Return recordInfo
         End Try
@@ -603,7 +603,7 @@ Partial Public Class AccountingLinkMain
         Dim resp As String = getQBReply(outputXML, False)
         Dim errorCheck As QBErrorInfo = getQBError("DataExtAddRs", resp)
         If errorCheck.isError Then
-            common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", 0, "")
+            common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", AppLogEnum.Error_Result, "")
         Else
             Dim XMLDoc As XmlDocument = New XmlDocument()
             XMLDoc.LoadXml(resp)
@@ -658,7 +658,7 @@ Partial Public Class AccountingLinkMain
         Dim resp As String = getQBReply(outputXML, False)
         Dim errorCheck As QBErrorInfo = getQBError("DataExtDefAddRs", resp)
         If errorCheck.isError Then
-            common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", 0, "")
+            common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", AppLogEnum.Error_Result, "")
         Else
             Dim XMLDoc As XmlDocument = New XmlDocument()
             XMLDoc.LoadXml(resp)
@@ -746,7 +746,7 @@ Partial Public Class AccountingLinkMain
         Catch e As Exception
             ' Any exception, including one from the XML parse, is logged. The list built so far,
             ' possibly empty, is still returned.
-            common.writeLogToTalreVo("", "Error", "Error Processing QuickBooks TXN Search: " & e.Message, 0, "")
+            common.writeLogToTalreVo("", "Error", "Error Processing QuickBooks TXN Search: " & e.Message, AppLogEnum.Error_Result, "")
         End Try
 
         Return paymentMethodList
@@ -781,7 +781,7 @@ Partial Public Class AccountingLinkMain
         Dim resp As String = getQBReply(outputXML, False)
         Dim errorCheck As QBErrorInfo = getQBError("PaymentMethodAddRs", resp)
         If errorCheck.isError Then
-            common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", 0, "")
+            common.writeLogToTalreVo("", "", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", AppLogEnum.Error_Result, "")
         Else
             Dim XMLDoc As XmlDocument = New XmlDocument()
             XMLDoc.LoadXml(resp)

@@ -37,7 +37,7 @@ Partial Public Class AccountingLinkMain
 				QBVendorCreditinfo.Exists = False
 
 				If isDupCheck = False Then
-					common.writeLogToTalreVo("", "", errInfo.statusMessage & " [" & errInfo.statusSeverity & " (" & errInfo.statusCode & ")]", 0, "")
+					common.writeLogToTalreVo("", "", errInfo.statusMessage & " [" & errInfo.statusSeverity & " (" & errInfo.statusCode & ")]", AppLogEnum.Error_Result, "")
 				End If
 
 
@@ -71,7 +71,7 @@ Partial Public Class AccountingLinkMain
 				End If
 			Next
 		Catch ex As Exception
-			common.writeLogToTalreVo("", "Error", ex.Message, 0, "")
+			common.writeLogToTalreVo("", "Error", ex.Message, AppLogEnum.Error_Result, "")
 			QBVendorCreditinfo.isError = True
 			Return QBVendorCreditinfo
 		End Try
@@ -110,7 +110,7 @@ Partial Public Class AccountingLinkMain
 				QBreceiptinfo.Exists = False
 
 				If isDupCheck = False Then
-					common.writeLogToTalreVo("", "", errInfo.statusMessage & " [" & errInfo.statusSeverity & " (" & errInfo.statusCode & ")]", 0, "")
+					common.writeLogToTalreVo("", "", errInfo.statusMessage & " [" & errInfo.statusSeverity & " (" & errInfo.statusCode & ")]", AppLogEnum.Error_Result, "")
 				End If
 
 
@@ -146,7 +146,7 @@ Partial Public Class AccountingLinkMain
 				End If
 			Next
 		Catch ex As Exception
-			common.writeLogToTalreVo("", "Error", ex.Message, 0, "")
+			common.writeLogToTalreVo("", "Error", ex.Message, AppLogEnum.Error_Result, "")
 			QBreceiptinfo.isError = True
 			Return QBreceiptinfo
 		End Try
@@ -331,7 +331,7 @@ Partial Public Class AccountingLinkMain
 				Next
 			Catch ex As Exception
 				txttoadd = "Error Retrieving Tax Codes: " & ex.Message
-				common.writeLogToTalreVo("", "Error", txttoadd, 0, "")
+				common.writeLogToTalreVo("", "Error", txttoadd, AppLogEnum.Error_Result, "")
 			End Try
 
 		End If

@@ -154,7 +154,7 @@ Partial Public Class AccountingLinkMain
             ' The message box and the log both receive the failure. Callers get no signal.
             MsgBox(ex.Message & "")
             Dim E As String = "Error Saving Settings: " & ex.Message
-            common.writeLogToTalreVo("", "Error", E, 0, "")
+            common.writeLogToTalreVo("", "Error", E, AppLogEnum.Error_Result, "")
         End Try
     End Sub
 
@@ -185,11 +185,11 @@ Partial Public Class AccountingLinkMain
 
             Try
                 If (cb_talrevo_type.SelectedIndex) = 0 Then
-                    common.writeLogToTalreVo("", "Info", "talreVo Edition: Enterprise", 9, "")
+                    common.writeLogToTalreVo("", "Info", "talreVo Edition: Enterprise", AppLogEnum.App_Info_result, "")
                     talreVoConnectionInfo.talreVoType = "E"
                     talreVoConnectionInfo.fullHost = "https://" + talreVoConnectionInfo.host
                 ElseIf (cb_talrevo_type.SelectedIndex) > 0 And (cb_talrevo_type.SelectedIndex) < 4 Then
-                    common.writeLogToTalreVo("", "Info", "talreVo Edition: Streamline", 9, "")
+                    common.writeLogToTalreVo("", "Info", "talreVo Edition: Streamline", AppLogEnum.App_Info_result, "")
                     talreVoConnectionInfo.talreVoType = "S"
                     talreVoConnectionInfo.fullHost = simPROstreamline_webaddress
                     ' The Streamline ID comes from the server box, which holds the host text.
@@ -313,7 +313,7 @@ Partial Public Class AccountingLinkMain
             cb_talrevo_type.SelectedIndex = talreVoConnectionInfo.talreVoTypeIndex
         Catch ex As Exception
             Dim E As String = "Error reading saved settings: " & ex.Message
-            common.writeLogToTalreVo("", "Error", E, 0, "")
+            common.writeLogToTalreVo("", "Error", E, AppLogEnum.Error_Result, "")
         End Try
         ' True is returned even when the catch ran. Failures show only in the log.
         Return True

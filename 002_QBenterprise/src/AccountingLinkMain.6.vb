@@ -109,7 +109,7 @@ Partial Public Class AccountingLinkMain
             save_talrevoQBsettings(False)
             regKey.Close()
         Catch ex As Exception
-            common.writeLogToTalreVo("", "Error", "Error reading saved settings from the Registry: " + ex.Message, 0, "")
+            common.writeLogToTalreVo("", "Error", "Error reading saved settings from the Registry: " + ex.Message, AppLogEnum.Error_Result, "")
         End Try
         Return True
     End Function
@@ -179,7 +179,7 @@ Partial Public Class AccountingLinkMain
             End If
         Catch ex As Exception
             txttoadd = "Error communicating with talreVo Servers : " + vbCrLf + ex.Message + vbCrLf + "Make sure you are connected to the Internet."
-            common.writeLogToTalreVo("", "Error", txttoadd, 0, "")
+            common.writeLogToTalreVo("", "Error", txttoadd, AppLogEnum.Error_Result, "")
         End Try
         Return False
     End Function
@@ -196,7 +196,7 @@ Partial Public Class AccountingLinkMain
                     End If
                 Catch ex As Exception
                     txttoadd = "Warning: Problem trying to remove old enterprise files: " + ex.Message + vbCrLf
-                    common.writeLogToTalreVo("", "Warning", txttoadd, 8, "")
+                    common.writeLogToTalreVo("", "Warning", txttoadd, AppLogEnum.App_Warning_result, "")
                 End Try
 
                 Try
@@ -235,7 +235,7 @@ Partial Public Class AccountingLinkMain
                     Application.Exit()
                 Catch ex As Exception
                     txttoadd = "Error updating to latest version: " + ex.Message + vbCrLf
-                    common.writeLogToTalreVo("", "Error", txttoadd, 0, "")
+                    common.writeLogToTalreVo("", "Error", txttoadd, AppLogEnum.Error_Result, "")
                     common.enable_buttons()
                 End Try
             End If
@@ -254,7 +254,7 @@ Partial Public Class AccountingLinkMain
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
-            common.writeLogToTalreVo("", "Error", "Error Removing Old Program Files: " + ex.Message, 0, "")
+            common.writeLogToTalreVo("", "Error", "Error Removing Old Program Files: " + ex.Message, AppLogEnum.Error_Result, "")
         End Try
         Return True
     End Function
@@ -268,7 +268,7 @@ Partial Public Class AccountingLinkMain
             End If
         Catch ex As Exception
             MsgBox(ex.Message)
-            common.writeLogToTalreVo("", "Error", "Error Removing Old Enterpise Files: " + ex.Message, 0, "")
+            common.writeLogToTalreVo("", "Error", "Error Removing Old Enterpise Files: " + ex.Message, AppLogEnum.Error_Result, "")
         End Try
         Return True
     End Function
@@ -282,7 +282,7 @@ Partial Public Class AccountingLinkMain
             End If
         Catch ex As Exception
             MsgBox("Error renaming old Settings File: " + ex.Message + " - Please contact Support")
-            common.writeLogToTalreVo("", "Error", "Error renaming old Settings File: " + ex.Message + " - Please contact Support", 0, "")
+            common.writeLogToTalreVo("", "Error", "Error renaming old Settings File: " + ex.Message + " - Please contact Support", AppLogEnum.Error_Result, "")
         End Try
         Return True
     End Function
@@ -341,7 +341,7 @@ Partial Public Class AccountingLinkMain
             requestProcessor.EndSession(ticket)
             requestProcessor.CloseConnection()
         Catch ex As Exception
-            common.writeLogToTalreVo("", "Error", "Error getting Response from QuickBooks. " + ex.Message, 0, "")
+            common.writeLogToTalreVo("", "Error", "Error getting Response from QuickBooks. " + ex.Message, AppLogEnum.Error_Result, "")
             Me.Activate()
             Me.BringToFront()
             Try

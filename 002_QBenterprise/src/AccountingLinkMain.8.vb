@@ -90,7 +90,7 @@ Partial Public Class AccountingLinkMain
         lbl_installation_path.Text = path
         If debug Then
             common.write_debug("Instalation Path is set to " & path)
-            common.writeLogToTalreVo("", "Info", "Instalation Path is set to " & path, 10, "")
+            common.writeLogToTalreVo("", "Info", "Instalation Path is set to " & path, AppLogEnum.Default_result, "")
         End If
         If parsedData("PROXY")("ON").ToString Then
             If debug Then common.write_debug("Proxy is turned on")
@@ -102,24 +102,24 @@ Partial Public Class AccountingLinkMain
             If debug Then
                 txttoadd = "Proxy server is " & txt_proxy.Text
                 common.write_debug(txttoadd)
-                common.writeLogToTalreVo("", "Info", txttoadd, 10, "")
+                common.writeLogToTalreVo("", "Info", txttoadd, AppLogEnum.Default_result, "")
             End If
             If debug Then
                 txttoadd = "Proxy port is " & txt_proxyport.Text
                 common.write_debug(txttoadd)
-                common.writeLogToTalreVo("", "Info", txttoadd, 10, "")
+                common.writeLogToTalreVo("", "Info", txttoadd, AppLogEnum.Default_result, "")
             End If
             If debug Then
                 txttoadd = "Proxy Username is " & txt_proxyUN.Text
                 common.write_debug(txttoadd)
-                common.writeLogToTalreVo("", "Info", txttoadd, 10, "")
+                common.writeLogToTalreVo("", "Info", txttoadd, AppLogEnum.Default_result, "")
             End If
             If debug Then
                 txttoadd = "Proxy Password is " & If(txt_proxyPass.Text = "", "(empty)", "********")
                 common.write_debug(txttoadd)
-                common.writeLogToTalreVo("", "Info", txttoadd, 10, "")
+                common.writeLogToTalreVo("", "Info", txttoadd, AppLogEnum.Default_result, "")
             End If
-            common.writeLogToTalreVo("", "Events", "Connected via Proxy " & txt_proxy.Text & " Port: " & txt_proxyport.Text, 9, "")
+            common.writeLogToTalreVo("", "Events", "Connected via Proxy " & txt_proxy.Text & " Port: " & txt_proxyport.Text, AppLogEnum.App_Info_result, "")
 
         End If
         'Check if autoupdater is required
@@ -128,7 +128,7 @@ Partial Public Class AccountingLinkMain
             If debug Then
                 txttoadd = "Auto Update is required"
                 common.write_debug(txttoadd)
-                common.writeLogToTalreVo("", "Info", txttoadd, 10, "")
+                common.writeLogToTalreVo("", "Info", txttoadd, AppLogEnum.Default_result, "")
             End If
             Auto_Update()
         End If
@@ -164,7 +164,7 @@ Partial Public Class AccountingLinkMain
                     If debug Then
                         txttoadd = "Running the setup Wizard"
                         common.write_debug(txttoadd)
-                        common.writeLogToTalreVo("", "Info", txttoadd, 10, "")
+                        common.writeLogToTalreVo("", "Info", txttoadd, AppLogEnum.Default_result, "")
                     End If
                     'set the payment fix to true for future updates
                     common.iniSave("VERSION", "PAYMENT_FIX", "true")
@@ -205,9 +205,9 @@ Partial Public Class AccountingLinkMain
         If Not debug Then Me.Text = "QuickBooks Accounting Link - Version " & LargeRevision & "." & SmallRevision
         lbl_version_main.Text = "Version: " & LargeRevision & "." & SmallRevision
 
-        common.writeLogToTalreVo("", "Info", "QuickBooks Accounting Link Started", 9, "")
-        common.writeLogToTalreVo("", "Events", "Link Started - Program path : " & path, 9, "")
-        common.writeLogToTalreVo("", "Events", "Version: " & LargeRevision & "." & SmallRevision, 9, "")
+        common.writeLogToTalreVo("", "Info", "QuickBooks Accounting Link Started", AppLogEnum.App_Info_result, "")
+        common.writeLogToTalreVo("", "Events", "Link Started - Program path : " & path, AppLogEnum.App_Info_result, "")
+        common.writeLogToTalreVo("", "Events", "Version: " & LargeRevision & "." & SmallRevision, AppLogEnum.App_Info_result, "")
 
         If parsedData("HOSTS").Count > 1 Then
             isMultiHost = True
@@ -261,7 +261,7 @@ Partial Public Class AccountingLinkMain
         '*************************************
         Try
             If company_ID <> "" And company_ID >= 0 Then
-                common.writeLogToTalreVo("", "Info", "Company ID set to " & CStr(company_ID), 9, "")
+                common.writeLogToTalreVo("", "Info", "Company ID set to " & CStr(company_ID), AppLogEnum.App_Info_result, "")
             End If
         Catch ex As Exception
 
@@ -273,7 +273,7 @@ Partial Public Class AccountingLinkMain
         If debug Then
             txttoadd = "Accounting Link Startup Complete" & vbCrLf & "--------------------------------------"
             common.write_debug(txttoadd)
-            common.writeLogToTalreVo("", "Info", txttoadd, 10, "")
+            common.writeLogToTalreVo("", "Info", txttoadd, AppLogEnum.Default_result, "")
         End If
 
         '-----------------------------------------------------
@@ -411,7 +411,7 @@ Partial Public Class AccountingLinkMain
             Try
                 itemsResult = QBitems.LoadQBItems(False)
             Catch ex As Exception
-                common.writeLogToTalreVo("", "Error", "Unable to check for QB Items: " & ex.Message, 0, "")
+                common.writeLogToTalreVo("", "Error", "Unable to check for QB Items: " & ex.Message, AppLogEnum.Error_Result, "")
                 MessageBox.Show("Unable to check for QB Items: " & ex.Message & " :: Link will now close", "Error", MessageBoxButtons.OK)
                 Application.Exit()
                 Me.Close()
@@ -427,7 +427,7 @@ Partial Public Class AccountingLinkMain
                     QBitems.Show()
                 End If
             Catch ex As Exception
-                common.writeLogToTalreVo("", "Error", "Unable to check for QB Items: " & ex.Message, 0, "")
+                common.writeLogToTalreVo("", "Error", "Unable to check for QB Items: " & ex.Message, AppLogEnum.Error_Result, "")
                 MessageBox.Show("Unable to check for QB Items: " & ex.Message & " :: Link will now close", "Error", MessageBoxButtons.OK)
                 Application.Exit()
                 Me.Close()
@@ -535,7 +535,7 @@ Partial Public Class AccountingLinkMain
         Catch ex As Exception
             txttoadd = "Error communicating with talreVo Servers : " & vbCrLf & ex.Message & vbCrLf & "Make sure you are connected to the " _
                                             & "Internet."
-            common.writeLogToTalreVo("", "Error", txttoadd, 0, "")
+            common.writeLogToTalreVo("", "Error", txttoadd, AppLogEnum.Error_Result, "")
             Return False
         End Try
 
@@ -567,7 +567,7 @@ Partial Public Class AccountingLinkMain
             End If
             setCompanyInfoFromQBResponse(myStringResponse)
         Catch ex As Exception
-            common.writeLogToTalreVo("", "Error", "Unable to read company information from QuickBooks: " & ex.Message, 0, "")
+            common.writeLogToTalreVo("", "Error", "Unable to read company information from QuickBooks: " & ex.Message, AppLogEnum.Error_Result, "")
         End Try
 
         Return ""

@@ -98,7 +98,7 @@ Partial Public Class AccountingLinkMain
                                     getQBVersion(Nothing)
                                 Else
                                     'file name is missing.  Write an error message to the log file and close connection to QuickBooks
-                                    common.writeLogToTalreVo("", "Error getting supported QBXML versions from QuickBooks: " & ex.Message, 0, 0, "")
+                                    common.writeLogToTalreVo("", "Error getting supported QBXML versions from QuickBooks: " & ex.Message, 0, AppLogEnum.Error_Result, "")
                                     ' Application.Exit does not end this method, and control still
                                     ' returns to the caller. Setting stopExecution is what stops
                                     ' later failures from prompting again.
@@ -108,7 +108,7 @@ Partial Public Class AccountingLinkMain
                                 End If
                             Else
                                 'Dialog cancelled.  Write an error message to the log file and close connection to QuickBooks
-                                common.writeLogToTalreVo("", "Error getting supported QBXML versions from QuickBooks: " & ex.Message, 0, 0, "")
+                                common.writeLogToTalreVo("", "Error getting supported QBXML versions from QuickBooks: " & ex.Message, 0, AppLogEnum.Error_Result, "")
                                 Application.Exit()
                                 Me.Close()
                                 stopExecution = True
@@ -127,7 +127,7 @@ Partial Public Class AccountingLinkMain
                         QBHostInfo.SupportedQBXMLVersion = "6.0"
                     Else
                         'Write an error message to the log file and close connection to QuickBooks
-                        common.writeLogToTalreVo("", "Error getting supported QBXML versions from QuickBooks: " & ex.Message, 0, 0, "")
+                        common.writeLogToTalreVo("", "Error getting supported QBXML versions from QuickBooks: " & ex.Message, 0, AppLogEnum.Error_Result, "")
                         Application.Exit()
                         Me.Close()
                         stopExecution = True
@@ -149,7 +149,7 @@ Partial Public Class AccountingLinkMain
                         getQBVersion(Nothing)
                     Else
                         'Write an error message to the log file and close connection to QuickBooks
-                        common.writeLogToTalreVo("", "Error getting supported QBXML versions from QuickBooks: " & ex.Message, 0, 0, "")
+                        common.writeLogToTalreVo("", "Error getting supported QBXML versions from QuickBooks: " & ex.Message, 0, AppLogEnum.Error_Result, "")
                         Application.Exit()
                         Me.Close()
                         stopExecution = True
@@ -186,7 +186,7 @@ Partial Public Class AccountingLinkMain
         Dim myQBErrInfo As QBErrorInfo = getQBError("CurrencyQueryRs", response)
         If myQBErrInfo.isError Then
             'found an error
-            common.writeLogToTalreVo("", "", myQBErrInfo.statusMessage & " [" & myQBErrInfo.statusSeverity & " (" & myQBErrInfo.statusCode & ")]", 0, "")
+            common.writeLogToTalreVo("", "", myQBErrInfo.statusMessage & " [" & myQBErrInfo.statusSeverity & " (" & myQBErrInfo.statusCode & ")]", AppLogEnum.Error_Result, "")
         Else
             'parse good message in response
             Dim qbXmlDoc As New XmlDocument
@@ -287,14 +287,14 @@ Partial Public Class AccountingLinkMain
                         End If
 
                         QBHostInfo.Country = hostReturnNode.SelectSingleNode("./Country").InnerText
-                        common.writeLogToTalreVo("", "Info", "QuickBooks Version Country Code: " & QBHostInfo.Country, 9, "")
-                        common.writeLogToTalreVo("", "Info", "QuickBooks Version File Mode: " & QBHostInfo.QBFileMode, 9, "")
+                        common.writeLogToTalreVo("", "Info", "QuickBooks Version Country Code: " & QBHostInfo.Country, AppLogEnum.App_Info_result, "")
+                        common.writeLogToTalreVo("", "Info", "QuickBooks Version File Mode: " & QBHostInfo.QBFileMode, AppLogEnum.App_Info_result, "")
                     Catch ex As Exception
                         ' this catches the exception if you are not running QB enterprise as this value is not present
-                        common.writeLogToTalreVo("", "Info", "QuickBooks Product: " & QBHostInfo.ProductName, 9, "")
-                        common.writeLogToTalreVo("", "Info", "QuickBooks Major Version: " & QBHostInfo.MajorVersion, 9, "")
-                        common.writeLogToTalreVo("", "Info", "QuickBooks Minor Version: " & QBHostInfo.MinorVersion, 9, "")
-                        common.writeLogToTalreVo("", "Info", "QuickBooks Highest Support QBXML Version: " & QBHostInfo.SupportedQBXMLVersion, 9, "")
+                        common.writeLogToTalreVo("", "Info", "QuickBooks Product: " & QBHostInfo.ProductName, AppLogEnum.App_Info_result, "")
+                        common.writeLogToTalreVo("", "Info", "QuickBooks Major Version: " & QBHostInfo.MajorVersion, AppLogEnum.App_Info_result, "")
+                        common.writeLogToTalreVo("", "Info", "QuickBooks Minor Version: " & QBHostInfo.MinorVersion, AppLogEnum.App_Info_result, "")
+                        common.writeLogToTalreVo("", "Info", "QuickBooks Highest Support QBXML Version: " & QBHostInfo.SupportedQBXMLVersion, AppLogEnum.App_Info_result, "")
                     End Try
                 Next
             End If
@@ -333,8 +333,8 @@ Partial Public Class AccountingLinkMain
                     Catch ex As Exception
 
                     End Try
-                    common.writeLogToTalreVo("", "Info", "QuickBooks Company Name: " & QBCompanyInfo.CompanyName, 9, "")
-                    common.writeLogToTalreVo("", "Info", "QuickBooks Company Type: " & QBCompanyInfo.CompanyType, 9, "")
+                    common.writeLogToTalreVo("", "Info", "QuickBooks Company Name: " & QBCompanyInfo.CompanyName, AppLogEnum.App_Info_result, "")
+                    common.writeLogToTalreVo("", "Info", "QuickBooks Company Type: " & QBCompanyInfo.CompanyType, AppLogEnum.App_Info_result, "")
                 Next
             End If
 
@@ -620,13 +620,13 @@ Partial Public Class AccountingLinkMain
         QB_Version = QBHostInfo.SupportedQBXMLVersion
         If QB_Version = "" Then
             txt_test.Text &= "Unable to determine QuickBooks version." & vbCrLf
-            common.writeLogToTalreVo("", "Error", "Quckbooks Connection Test: Unable to determine QuickBooks version.", 0, "")
+            common.writeLogToTalreVo("", "Error", "Quckbooks Connection Test: Unable to determine QuickBooks version.", AppLogEnum.Error_Result, "")
             ' The 4.0 fallback is written to QB_Version only, and QBHostInfo.SupportedQBXMLVersion
             ' keeps its value.
             QB_Version = "4.0"
         Else
             txt_test.Text &= "Setting connections for " & QBProductName & vbCrLf
-            common.writeLogToTalreVo("", "Info", "Quckbooks Connection Test: Setting connections for " & QBProductName, 9, "")
+            common.writeLogToTalreVo("", "Info", "Quckbooks Connection Test: Setting connections for " & QBProductName, AppLogEnum.App_Info_result, "")
         End If
 
         ' Resetting first stops a name left from an earlier test from counting as success.
@@ -635,7 +635,7 @@ Partial Public Class AccountingLinkMain
         ' Either a company name or a company type is enough to report success.
         If Not QBCompanyInfo.CompanyType = "" Or Not QBCompanyInfo.CompanyName = "" Then
             txt_test.Text &= "SUCCESSFUL"
-            common.writeLogToTalreVo("", "Info", "QuickBooks Connection Test: SUCCESSFUL", 9, "")
+            common.writeLogToTalreVo("", "Info", "QuickBooks Connection Test: SUCCESSFUL", AppLogEnum.App_Info_result, "")
             lbl_myob_company_name.Text = QBCompanyInfo.CompanyName
         End If
 

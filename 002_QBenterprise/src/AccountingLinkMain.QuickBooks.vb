@@ -65,11 +65,11 @@ Partial Public Class AccountingLinkMain
                         current_row = current_row + 1
                         ' The position counts only rows of this kind that are skipped or exported.
                         lbl_sup_loaded.Text = "Skipping " & current_row.ToString & " of " & supplier_count.ToString
-                        common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, RecordType, "Skipping", 1, "")
+                        common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, RecordType, "Skipping", AppLogEnum.Success_Result, "")
                         If debug = True Then
                             txttoadd = "Never Export"
                             common.write_debug(txttoadd)
-                            common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, RecordType, txttoadd, 10, "")
+                            common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, RecordType, txttoadd, AppLogEnum.Default_result, "")
                         End If
                         Application.DoEvents()
                         If cb_testmode.Checked = True Then
@@ -77,7 +77,7 @@ Partial Public Class AccountingLinkMain
                             If debug = True Then
                                 txttoadd = "TEST MODE - RECORD NOT FLAGGED"
                                 common.write_debug(txttoadd)
-                                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, RecordType, txttoadd, 10, "")
+                                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, RecordType, txttoadd, AppLogEnum.Default_result, "")
                             End If
                         Else
                             Skip_Divider = True
@@ -89,7 +89,7 @@ Partial Public Class AccountingLinkMain
                             If debug = True Then
                                 txttoadd = "Exporting"
                                 common.write_debug(txttoadd)
-                                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, RecordType, txttoadd, 10, "")
+                                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, RecordType, txttoadd, AppLogEnum.Default_result, "")
                             End If
                             Application.DoEvents()
                             Dim vendor_details As QBXMLSupplier = DirectCast(row.Cells(7).Value, QBXMLSupplier)
@@ -123,9 +123,9 @@ Partial Public Class AccountingLinkMain
                             Dim ret As String = getQBReply(XML, False)
                             Dim qberr As QBErrorInfo = getQBError(If(vendor_data.Exists, "VendorModRs", "VendorAddRs"), ret)
                             If qberr.isError Then
-                                common.writeLogToTalreVo(RecordNumber, RecordType, "Not Exported into QuickBooks : " & qberr.statusMessage, 3, "")
+                                common.writeLogToTalreVo(RecordNumber, RecordType, "Not Exported into QuickBooks : " & qberr.statusMessage, AppLogEnum.Failed_Result, "")
                             Else
-                                common.writeLogToTalreVo(RecordNumber, RecordType, "Exported", 1, "")
+                                common.writeLogToTalreVo(RecordNumber, RecordType, "Exported", AppLogEnum.Success_Result, "")
                             End If
                             If debug = True Then common.write_debug("SQL Connection #8 Closed")
                             If cb_testmode.Checked = True Then
@@ -133,7 +133,7 @@ Partial Public Class AccountingLinkMain
                                 If debug = True Then
                                     txttoadd = "TEST MODE - RECORD NOT FLAGGED"
                                     common.write_debug(txttoadd)
-                                    common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, RecordType, txttoadd, 10, "")
+                                    common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, RecordType, txttoadd, AppLogEnum.Default_result, "")
                                 End If
                             Else
                                 Skip_Divider = True
@@ -162,7 +162,7 @@ Partial Public Class AccountingLinkMain
                 End If
             Catch ex As Exception
                 txttoadd = "Error Posting " & RecordType & ": " & ex.Message
-                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, RecordType, txttoadd, 3, "")
+                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, RecordType, txttoadd, AppLogEnum.Failed_Result, "")
                 lbl_sup_error.Text = lbl_sup_error.Text + 1
                 If lbl_sup_error.Text >= 1 Then
                     lbl_sup_error.BackColor = Color.Red
@@ -173,7 +173,7 @@ Partial Public Class AccountingLinkMain
         Next
 ' The stop jump lands here too, so the finished message is logged even when the run was stopped.
 ExitHere:
-        common.writeLogToTalreVo("", "Info", "Finished sending Suppliers and Contractors at " & Now.ToString, 9, "")
+        common.writeLogToTalreVo("", "Info", "Finished sending Suppliers and Contractors at " & Now.ToString, AppLogEnum.App_Info_result, "")
     End Sub
 #End Region
 
@@ -217,11 +217,11 @@ ExitHere:
                     If skip_cell.Value Then
                         current_row = current_row + 1
                         lbl_emp_loaded.Text = "Skipping " & current_row.ToString & " of " & employee_count.ToString
-                        common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", "Skipping", 1, "")
+                        common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", "Skipping", AppLogEnum.Success_Result, "")
                         If debug = True Then
                             txttoadd = "Never Export"
                             common.write_debug(txttoadd)
-                            common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", txttoadd, 10, "")
+                            common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", txttoadd, AppLogEnum.Default_result, "")
                         End If
                         Application.DoEvents()
                         If cb_testmode.Checked = True Then
@@ -229,7 +229,7 @@ ExitHere:
                             If debug = True Then
                                 txttoadd = "TEST MODE - RECORD NOT FLAGGED"
                                 common.write_debug(txttoadd)
-                                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", txttoadd, 10, "")
+                                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", txttoadd, AppLogEnum.Default_result, "")
                             End If
                         Else
                             Skip_Divider = True
@@ -241,7 +241,7 @@ ExitHere:
                             If debug = True Then
                                 txttoadd = "Exporting"
                                 common.write_debug(txttoadd & " Employee " & RecordNumber)
-                                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", txttoadd, 10, "")
+                                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", txttoadd, AppLogEnum.Default_result, "")
                             End If
                             Application.DoEvents()
                             Dim employee_details As QBXMLEmployee = DirectCast(row.Cells(7).Value, QBXMLEmployee)
@@ -262,16 +262,16 @@ ExitHere:
                             ' On an error reply the row is logged with code 3 and left unflagged,
                             ' and the loop moves on to the next row.
                             If errorCheck.isError = True Then
-                                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", 3, "")
+                                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", errorCheck.statusMessage & " [" & errorCheck.statusSeverity & " (" & errorCheck.statusCode & ")]", AppLogEnum.Failed_Result, "")
                                 Continue For
                             Else
-                                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", "Exported into QuickBooks", 1, "")
+                                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", "Exported into QuickBooks", AppLogEnum.Success_Result, "")
                             End If
                             If cb_testmode.Checked = True Then
                                 If debug = True Then
                                     txttoadd = "TEST MODE - RECORD NOT FLAGGED"
                                     common.write_debug(txttoadd)
-                                    common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", txttoadd, 10, "")
+                                    common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", txttoadd, AppLogEnum.Default_result, "")
                                 End If
                                 Skip_Divider = False
                             Else
@@ -296,7 +296,7 @@ ExitHere:
                 End If
             Catch ex As Exception
                 txttoadd = "Error Posting Employee: " & ex.Message
-                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", txttoadd, 3, "")
+                common.writeLogToTalreVo(DisplayName & " - " & RecordNumber, "Employee", txttoadd, AppLogEnum.Failed_Result, "")
                 lbl_emp_error.Text = lbl_emp_error.Text + 1
                 If lbl_emp_error.Text >= 1 Then
                     lbl_emp_error.BackColor = Color.Red
@@ -306,7 +306,7 @@ ExitHere:
             End Try
         Next
 ExitHere:
-        common.writeLogToTalreVo("", "Info", "Finished sending Employees at " & Now.ToString, 9, "")
+        common.writeLogToTalreVo("", "Info", "Finished sending Employees at " & Now.ToString, AppLogEnum.App_Info_result, "")
     End Sub
 #End Region
 
@@ -390,18 +390,18 @@ ExitHere:
                     If skip_cell.Value Then
                         current_row = current_row + 1
                         lbl_inv_loaded.Text = "Skipping " & current_row.ToString & " of " & invoice_count.ToString
-                        common.writeLogToTalreVo(RecordNumber, "Invoice", "Skipping", 1, "")
+                        common.writeLogToTalreVo(RecordNumber, "Invoice", "Skipping", AppLogEnum.Success_Result, "")
                         Application.DoEvents()
                         If debug = True Then
                             txttoadd = "Never Export"
                             common.write_debug(txttoadd)
-                            common.writeLogToTalreVo(RecordNumber, "Invoice", txttoadd, 10, "")
+                            common.writeLogToTalreVo(RecordNumber, "Invoice", txttoadd, AppLogEnum.Default_result, "")
                         End If
                         If cb_testmode.Checked = True Then
                             If debug = True Then
                                 txttoadd = "TEST MODE - RECORD NOT FLAGGED"
                                 common.write_debug(txttoadd)
-                                common.writeLogToTalreVo(RecordNumber, "Invoice", txttoadd, 10, "")
+                                common.writeLogToTalreVo(RecordNumber, "Invoice", txttoadd, AppLogEnum.Default_result, "")
                             End If
                             Skip_Divider = False
                         Else
@@ -432,12 +432,12 @@ ExitHere:
                                 ' in the reply. Any other code, including a warning code, goes to
                                 ' the error branch and the record stays unflagged.
                                 If XML_Reply.Contains("statusCode=""0""") = True Then
-                                    common.writeLogToTalreVo(RecordNumber, RecordType, "Successfully Posted into QuickBooks", 1, "")
+                                    common.writeLogToTalreVo(RecordNumber, RecordType, "Successfully Posted into QuickBooks", AppLogEnum.Success_Result, "")
                                     ' The tax-inclusive total is the sum of two strings parsed
                                     ' with CDbl under the current culture. For example,
                                     ' AmountExTax "100.00" and GST "10.00" give 110, and the same
                                     ' sum goes to QBroundingfix.
-                                    If debug = True Then common.writeLogToTalreVo("", "Debug", RecordType & " #" & RecordNumber & " Inc Amount:" & (CDbl(AmountExTax) + CDbl(GST)), 10, "")
+                                    If debug = True Then common.writeLogToTalreVo("", "Debug", RecordType & " #" & RecordNumber & " Inc Amount:" & (CDbl(AmountExTax) + CDbl(GST)), AppLogEnum.Default_result, "")
                                     ' The add has already succeeded at this point. If the amount
                                     ' conversion or the rounding call throws, the outer Catch
                                     ' counts an error and the row is not flagged, so the record
@@ -470,14 +470,14 @@ ExitHere:
                                         lbl_inv_error.BackColor = Color.Silver
                                     End If
                                     Skip_Divider = False
-                                    common.writeLogToTalreVo(RecordNumber, RecordType, ret.statusSeverity.ToUpper & " - (" & ret.statusCode & ")" & ret.statusMessage, 3, "")
+                                    common.writeLogToTalreVo(RecordNumber, RecordType, ret.statusSeverity.ToUpper & " - (" & ret.statusCode & ")" & ret.statusMessage, AppLogEnum.Failed_Result, "")
                                 End If
                             Else
                                 ' A record found already in QuickBooks is not sent again. It is
                                 ' flagged only when flag-on-duplicate is ticked and test mode is
                                 ' off.
                                 txttoadd = "[Duplicate Record found in QuickBooks]"
-                                common.writeLogToTalreVo(RecordNumber, RecordType, txttoadd, 2, "")
+                                common.writeLogToTalreVo(RecordNumber, RecordType, txttoadd, AppLogEnum.Warning_Result, "")
                                 XML_Reply = "statusCode=""0"""
                                 If cb_flagondup.Checked = True And cb_testmode.Checked = False Then
                                     Skip_Divider = True
@@ -503,7 +503,7 @@ ExitHere:
                 End If
             Catch ex As Exception
                 txttoadd = "Error Posting: " & ex.Message
-                common.writeLogToTalreVo(RecordNumber, RecordType, txttoadd, 3, "")
+                common.writeLogToTalreVo(RecordNumber, RecordType, txttoadd, AppLogEnum.Failed_Result, "")
                 lbl_inv_error.Text = lbl_inv_error.Text + 1
                 If lbl_inv_error.Text >= 1 Then
                     lbl_inv_error.BackColor = Color.Red
@@ -513,7 +513,7 @@ ExitHere:
             End Try
         Next
 ExitHere:
-        common.writeLogToTalreVo("", "Info", "Finished sending Invoices and Credits at " & Now.ToString, 9, "")
+        common.writeLogToTalreVo("", "Info", "Finished sending Invoices and Credits at " & Now.ToString, AppLogEnum.App_Info_result, "")
     End Sub
 #End Region
 
@@ -544,7 +544,7 @@ ExitHere:
                 If skip_cell.Value Then
                     current_row = current_row + 1
                     lbl_invpay_loaded.Text = "Skipping " & current_row.ToString & " of " & payment_count.ToString
-                    common.writeLogToTalreVo(RecordNumber, "Payment", "Skipping", 1, "")
+                    common.writeLogToTalreVo(RecordNumber, "Payment", "Skipping", AppLogEnum.Success_Result, "")
                     Application.DoEvents()
                     flagme = Not cb_testmode.Checked
                 ElseIf export_cell.Value Then
@@ -564,7 +564,7 @@ ExitHere:
                     If payment_data.Exists = False Then
                         Dim XML_Reply As String = getQBReply(common.generateQBXML(Of QBXMLPayment)(payment, "ReceivePaymentAdd"), False)
                         If XML_Reply.Contains("statusCode=""0""") = True Then
-                            common.writeLogToTalreVo(RecordNumber, "Payment", "Successfully Posted into QuickBooks", 1, "")
+                            common.writeLogToTalreVo(RecordNumber, "Payment", "Successfully Posted into QuickBooks", AppLogEnum.Success_Result, "")
                             Dim replyDoc As New Xml.XmlDocument
                             replyDoc.LoadXml(XML_Reply)
                             Dim dataExtension As New QBDataExtension
@@ -582,11 +582,11 @@ ExitHere:
                             If debug = True Then common.write_debug("A non exception error Occured Adding Payment: " & ret.statusSeverity.ToUpper & " - (" & ret.statusCode & ")" & ret.statusMessage)
                             lbl_invpay_error.Text = lbl_invpay_error.Text + 1
                             lbl_invpay_error.BackColor = Color.Red
-                            common.writeLogToTalreVo(RecordNumber, "Payment", ret.statusSeverity.ToUpper & " - (" & ret.statusCode & ")" & ret.statusMessage, 3, "")
+                            common.writeLogToTalreVo(RecordNumber, "Payment", ret.statusSeverity.ToUpper & " - (" & ret.statusCode & ")" & ret.statusMessage, AppLogEnum.Failed_Result, "")
                         End If
                     Else
                         txttoadd = "[Duplicate Record found in QuickBooks]"
-                        common.writeLogToTalreVo(RecordNumber, "Payment", txttoadd, 2, "")
+                        common.writeLogToTalreVo(RecordNumber, "Payment", txttoadd, AppLogEnum.Warning_Result, "")
                         flagme = cb_flagondup.Checked And Not cb_testmode.Checked
                     End If
                 End If
@@ -603,12 +603,12 @@ ExitHere:
                 End If
             Catch ex As Exception
                 txttoadd = "Error Posting: " & ex.Message
-                common.writeLogToTalreVo(RecordNumber, "Payment", txttoadd, 3, "")
+                common.writeLogToTalreVo(RecordNumber, "Payment", txttoadd, AppLogEnum.Failed_Result, "")
                 lbl_invpay_error.Text = lbl_invpay_error.Text + 1
                 lbl_invpay_error.BackColor = Color.Red
             End Try
         Next
-        common.writeLogToTalreVo("", "Info", "Finished sending Payments at " & Now.ToString, 9, "")
+        common.writeLogToTalreVo("", "Info", "Finished sending Payments at " & Now.ToString, AppLogEnum.App_Info_result, "")
     End Sub
 #End Region
 

@@ -62,7 +62,7 @@ Partial Public Class Common
             objWriter.Close()
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error writing CSV File: " & ex.Message
-            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             ' The failure is logged before returning False, so callers only need to check the
             ' result.
             Return False
@@ -77,7 +77,7 @@ Partial Public Class Common
             ' ExceptionObject is typed as Object, so ToString is used rather than Exception
             ' members.
             Dim objException As Object = e.ExceptionObject
-            writeLogToTalreVo("", "Error", objException.ToString, 0, "")
+            writeLogToTalreVo("", "Error", objException.ToString, AppLogEnum.Error_Result, "")
             WriteToEventLog(objException.ToString, "talreVo Accounting Link")
         End If
 

@@ -252,7 +252,7 @@ Partial Public Class Common
 
                                 AccountingLinkMain.xml_client = ""
                                 AccountingLinkMain.xml_client_count = 0
-                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, 2, "")
+                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, AppLogEnum.Warning_Result, "")
                                 exported_count += 0
                             End If
 
@@ -347,7 +347,7 @@ Partial Public Class Common
                                     AccountingLinkMain.xml_contractor_count = 0
                                 End If
 
-                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, 2, "")
+                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, AppLogEnum.Warning_Result, "")
                                 exported_count += 0
                             End If
 
@@ -418,7 +418,7 @@ Partial Public Class Common
                                 AccountingLinkMain.xml_employee = ""
                                 AccountingLinkMain.xml_employee_count = 0
 
-                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, 2, "")
+                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, AppLogEnum.Warning_Result, "")
                                 exported_count += 0
                             End If
 
@@ -490,7 +490,7 @@ Partial Public Class Common
 
                                 AccountingLinkMain.xml_invoices = ""
                                 AccountingLinkMain.xml_invoices_count = 0
-                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, 2, "")
+                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, AppLogEnum.Warning_Result, "")
                                 exported_count += 0
                             End If
 
@@ -573,7 +573,7 @@ Partial Public Class Common
                                 AccountingLinkMain.xml_payments = ""
                                 AccountingLinkMain.xml_payments_count = 0
 
-                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, 2, "")
+                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, AppLogEnum.Warning_Result, "")
                                 exported_count += 0
                             End If
                         End If
@@ -683,7 +683,7 @@ Partial Public Class Common
                                 End If
 
 
-                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, 2, "")
+                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, AppLogEnum.Warning_Result, "")
                                 exported_count += 0
                             End If
 
@@ -756,7 +756,7 @@ Partial Public Class Common
 
                                 AccountingLinkMain.xml_journal = ""
                                 AccountingLinkMain.xml_journal_count = 0
-                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, 2, "")
+                                writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, AppLogEnum.Warning_Result, "")
                                 exported_count += 0
                             End If
                         End If
@@ -856,12 +856,12 @@ Partial Public Class Common
                 ElseIf InStr(lines(3), "<ErrorType>InvalidRequest</ErrorType>") Then
                     xmldataerrors &= "There was a problem with the request." & vbNewLine
                     AccountingLinkMain.txttoadd = xmldataerrors
-                    writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                    writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
                 ElseIf InStr(lines(3), "<ErrorType>InvalidAccount</ErrorType>") Then
 
                     xmldataerrors &= "The talreVo username and/or password are incorrect" & vbNewLine
                     AccountingLinkMain.txttoadd = xmldataerrors
-                    writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                    writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
                 Else
                     If multisearch Then Return xmlResults
                     'load xml into memory   
@@ -987,17 +987,17 @@ Partial Public Class Common
 
             Dim st As New StackTrace(ex, True)
             AccountingLinkMain.txttoadd = "Error Getting XML from talreVo: " & ex.Message
-            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             Return False
         Catch ex As UriFormatException
             Dim st As New StackTrace(ex, True)
             AccountingLinkMain.txttoadd = "Error Getting XML from talreVo: " & ex.Message
-            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             Return False
         Catch ex As Exception
             Dim st As New StackTrace(ex, True)
             AccountingLinkMain.txttoadd = "Error Getting XML from talreVo: " & ex.Message
-            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             If InStr(ex.Message, "An error occurred while parsing EntityName") Then
                 Dim pos1 As Integer = ex.Message.IndexOf(",", 49)
                 Dim errrow As Integer = ex.Message.Substring(49, pos1 - 49)
@@ -1015,7 +1015,7 @@ Partial Public Class Common
                     strReader = File.OpenText(logFile)
 
                     AccountingLinkMain.txttoadd = type & " not loaded.  An invalid character was found in the data from talreVo"
-                    writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                    writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
                     Dim errorText As String = ""
                     Dim counter As Integer = 0
 
@@ -1043,7 +1043,7 @@ Partial Public Class Common
                         counter = counter + 1
                     Loop
                     AccountingLinkMain.txttoadd = errorText
-                    writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                    writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
                     strReader.Close()
 
 

@@ -41,11 +41,11 @@ Partial Public Class Common
                             If i = 1 Then
                                 AccountingLinkMain.lbl_talrevo_company_name.Text = companies(0).CompanyName
                                 AccountingLinkMain.cb_talrevo_company.Enabled = False
-                                writeLogToTalreVo("", "Info", "talreVo Company Changed", 9, "")
-                                writeLogToTalreVo("", "Info", "talreVo Host: " & AccountingLinkMain.talreVoConnectionInfo.host, 9, "")
-                                writeLogToTalreVo("", "Info", "talreVo Company: " & AccountingLinkMain.company_Name(AccountingLinkMain.talreVoConnectionInfo.selectedCompany), 9, "")
-                                writeLogToTalreVo("", "Info", "talreVo Country: " & AccountingLinkMain.talreVoVersion.Country, 9, "")
-                                writeLogToTalreVo("", "Info", "talreVo Version: " & AccountingLinkMain.talreVoVersion.Gen & "." & AccountingLinkMain.talreVoVersion.Minor, 9, "")
+                                writeLogToTalreVo("", "Info", "talreVo Company Changed", AppLogEnum.App_Info_result, "")
+                                writeLogToTalreVo("", "Info", "talreVo Host: " & AccountingLinkMain.talreVoConnectionInfo.host, AppLogEnum.App_Info_result, "")
+                                writeLogToTalreVo("", "Info", "talreVo Company: " & AccountingLinkMain.company_Name(AccountingLinkMain.talreVoConnectionInfo.selectedCompany), AppLogEnum.App_Info_result, "")
+                                writeLogToTalreVo("", "Info", "talreVo Country: " & AccountingLinkMain.talreVoVersion.Country, AppLogEnum.App_Info_result, "")
+                                writeLogToTalreVo("", "Info", "talreVo Version: " & AccountingLinkMain.talreVoVersion.Gen & "." & AccountingLinkMain.talreVoVersion.Minor, AppLogEnum.App_Info_result, "")
                                 Return AccountingLinkMain.company_ID_Array(0)
                             ElseIf i > 1 Then
                                 AccountingLinkMain.lbl_talrevo_company_name.Text = "Please Select Company:"
@@ -64,15 +64,15 @@ Partial Public Class Common
             Catch e As Net.WebException
                 Dim st As StackTrace = New StackTrace(e, True)
                 AccountingLinkMain.txttoadd = "Error Getting Company ID: " & e.Message
-                writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             Catch e As UriFormatException
                 Dim st As StackTrace = New StackTrace(e, True)
                 AccountingLinkMain.txttoadd = "Error Getting Company ID: " & e.Message
-                writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             Catch ex As System.Exception
                 Dim st As StackTrace = New StackTrace(ex, True)
                 AccountingLinkMain.txttoadd = "Error Getting Company ID: " & ex.Message
-                writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             End Try
         Else
             Try
@@ -101,7 +101,7 @@ Partial Public Class Common
                     AccountingLinkMain.CompanyIDErrorCheck = ""
                     If InStr(newresponse(2), "</Companies>") Then
                         AccountingLinkMain.txttoadd = "Error: Could not get a list of company names from talreVo. Please contact talreVo Support."
-                        writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                        writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
                         AccountingLinkMain.CompanyIDErrorCheck = "error"
                         Return "Multiples"
                     Else
@@ -143,15 +143,15 @@ Partial Public Class Common
             Catch e As Net.WebException
                 Dim st As StackTrace = New StackTrace(e, True)
                 AccountingLinkMain.txttoadd = "Error Getting Company ID: " & e.Message
-                writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             Catch e As UriFormatException
                 Dim st As StackTrace = New StackTrace(e, True)
                 AccountingLinkMain.txttoadd = "Error Getting Company ID: " & e.Message
-                writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             Catch ex As System.Exception
                 Dim st As StackTrace = New StackTrace(ex, True)
                 AccountingLinkMain.txttoadd = "Error Getting Company ID: " & ex.Message
-                writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             End Try
         End If
         Return ""
@@ -199,7 +199,7 @@ Partial Public Class Common
             talreVoAddress = host
         End If
         Try
-            writeLogToTalreVo("", "Event", "Checking for Version 11", 9, "")
+            writeLogToTalreVo("", "Event", "Checking for Version 11", AppLogEnum.App_Info_result, "")
             Dim method As Object = "VersionRetrieve"
             Dim versionResponse As New VersionResult
             AccountingLinkMain.V11 = True
@@ -217,7 +217,7 @@ Partial Public Class Common
                 versionResponse = JsonConvert.DeserializeObject(Of VersionResult)(obj.ToString(), JS)
                 Dim parsedError As Boolean = parseError(response, False)
             Else
-                writeLogToTalreVo("", "Event", "Checking for Version 10", 9, "")
+                writeLogToTalreVo("", "Event", "Checking for Version 10", AppLogEnum.App_Info_result, "")
                 AccountingLinkMain.V11 = False
                 Dim MemStream As New System.IO.MemoryStream()
                 Dim XMLWriter As XmlWriter = XmlWriter.Create(MemStream)

@@ -317,7 +317,7 @@ Public Class QBitems
 
                 End If
             Catch ex As Exception
-                common.writeLogToTalreVo("", "Error", ex.Message, 0, "")
+                common.writeLogToTalreVo("", "Error", ex.Message, AppLogEnum.Error_Result, "")
                 common.write_debug(("[LoadQBItems] EXCEPTION:" & ex.Message))
                 ' The exception text is returned in place of "true" or "false".
                 Return ex.Message

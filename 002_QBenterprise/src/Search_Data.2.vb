@@ -45,7 +45,7 @@ Partial Public Class Search_Data
 
             Return addCustomerTypetoQB(CompanyGroup)
         Catch ex As Exception
-            common.writeLogToTalreVo("", "Error", ex.Message, 0, "")
+            common.writeLogToTalreVo("", "Error", ex.Message, AppLogEnum.Error_Result, "")
             Return False
         End Try
     End Function
@@ -122,13 +122,13 @@ Partial Public Class Search_Data
 
             If InStr(lines(3), "<ErrorType>InvalidRequest</ErrorType>") <> 0 Then
                 errorText += "There was a problem with the request." & vbCrLf
-                common.writeLogToTalreVo("", "Error", errorText, 0, "")
+                common.writeLogToTalreVo("", "Error", errorText, AppLogEnum.Error_Result, "")
                 Exit Try
             End If
 
             If InStr(lines(3), "<ErrorType>InvalidAccount</ErrorType>") <> 0 Then
                 errorText += "The talreVo username and/or password are incorrect" & vbCrLf
-                common.writeLogToTalreVo("", "Error", errorText, 0, "")
+                common.writeLogToTalreVo("", "Error", errorText, AppLogEnum.Error_Result, "")
                 Exit Try
             End If
 
@@ -435,7 +435,7 @@ Partial Public Class Search_Data
 
                 AccountingLinkMain.dgv_view_data.Rows.Add("Client", comment, True, False, user.AccRecContactID, details, "A", client)
 
-                common.writeLogToTalreVo(common.decodeXML(user.AccRecContactName, False) & " - " & user.AccRecContactID, "Client", "Downloaded", 1, "")
+                common.writeLogToTalreVo(common.decodeXML(user.AccRecContactName, False) & " - " & user.AccRecContactID, "Client", "Downloaded", AppLogEnum.Success_Result, "")
 
                 ' The label and the message pump are updated for each record so the form stays
                 ' responsive on long lists.

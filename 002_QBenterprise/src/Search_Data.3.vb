@@ -279,7 +279,7 @@ Partial Public Class Search_Data
 
                     AccountingLinkMain.dgv_view_data.Rows.Add(contact_type, supplier_data, True, False, supplier.AccPayContactID, qbData, "B", Client)
 
-                    common.writeLogToTalreVo(common.decodeXML(supplier.AccPayContactName, False) & " - " & supplier.AccPayContactID, contact_type, "Downloaded", 1, "")
+                    common.writeLogToTalreVo(common.decodeXML(supplier.AccPayContactName, False) & " - " & supplier.AccPayContactID, contact_type, "Downloaded", AppLogEnum.Success_Result, "")
                     update_label(True, supplier_count)
                     Application.DoEvents()
 
@@ -446,7 +446,7 @@ Partial Public Class Search_Data
                 qbData.Add("RecordNumber", employee.EmployeeID)
 
                 AccountingLinkMain.dgv_view_data.Rows.Add("Employee", real_name, True, False, "EMP" & employee.EmployeeID, qbData, "C", Client)
-                common.writeLogToTalreVo(common.decodeXML(employee.EmployeeName, False) & " - EMP" & employee.EmployeeID, "Employee", "Downloaded", 1, "")
+                common.writeLogToTalreVo(common.decodeXML(employee.EmployeeName, False) & " - EMP" & employee.EmployeeID, "Employee", "Downloaded", AppLogEnum.Success_Result, "")
                 update_label(True, employee_count)
                 Application.DoEvents()
 

@@ -51,25 +51,25 @@ Partial Public Class Search_Data
                 ' rule so the grid row lists them all.
                 If result.AccRecInvoiceNo = "" Then
                     AccountingLinkMain.txttoadd = invoicetype & " (" & result.AccRecInvoiceNo & ") Invoice Number is empty"
-                    common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3)
+                    common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result)
                     ContainsError = True
                     errDesc = errDesc & AccountingLinkMain.txttoadd & vbNewLine
                 End If
                 If result.DateIssued = "" Then
                     AccountingLinkMain.txttoadd = invoicetype & " (" & result.AccRecInvoiceNo & ") Date Issued is empty"
-                    common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3)
+                    common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result)
                     ContainsError = True
                     errDesc = errDesc & AccountingLinkMain.txttoadd & vbNewLine
                 End If
                 If result.PaymentTerm = "" Then
                     AccountingLinkMain.txttoadd = invoicetype & " (" & result.AccRecInvoiceNo & ") Payment Days is empty"
-                    common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3)
+                    common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result)
                     ContainsError = True
                     errDesc = errDesc & AccountingLinkMain.txttoadd & vbNewLine
                 End If
                 If result.PaymentTermType = "" Then
                     AccountingLinkMain.txttoadd = invoicetype & " (" & result.AccRecInvoiceNo & ") Payment Terms Type is empty"
-                    common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3)
+                    common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result)
                     ContainsError = True
                     errDesc = errDesc & AccountingLinkMain.txttoadd & vbNewLine
                 End If
@@ -81,7 +81,7 @@ Partial Public Class Search_Data
                     If Not String.IsNullOrEmpty(result.Category) Then
                         If result.Category.Length > 15 Then
                             AccountingLinkMain.txttoadd = invoicetype & " (" & result.AccRecInvoiceNo & ") Category [Cost Centre] '" & result.Category & "' name is greater than 15 characters.  Must be 15 characters or less."
-                            common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3)
+                            common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result)
                             ContainsError = True
                             errDesc = errDesc & AccountingLinkMain.txttoadd & vbNewLine
                         Else
@@ -90,7 +90,7 @@ Partial Public Class Search_Data
                                     customerCategories.Add(result.Category)
                                 Else
                                     AccountingLinkMain.txttoadd = invoicetype & " (" & result.AccRecInvoiceNo & ") Category [Cost Centre] '" & result.Category & "' not found in MYOB"
-                                    common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3)
+                                    common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result)
                                     ContainsError = True
                                     errDesc = errDesc & AccountingLinkMain.txttoadd & vbNewLine
                                 End If
@@ -108,7 +108,7 @@ Partial Public Class Search_Data
                     AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(2).ReadOnly = True
                     AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(3).ReadOnly = False
                     AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(1).Style.BackColor = Color.LightPink  'Error
-                    common.writeLogToTalreVo(result.AccRecInvoiceNo, "Invalid " & invoicetype, "Downloaded", 3)
+                    common.writeLogToTalreVo(result.AccRecInvoiceNo, "Invalid " & invoicetype, "Downloaded", AppLogEnum.Failed_Result)
                 Else
                     If AccountingLinkMain.V11 = False Then
 
@@ -260,7 +260,7 @@ Partial Public Class Search_Data
                     For Each value As InvoiceDepartmentResult In result.Departments
                         If value.AccountNo = "" Then
                             AccountingLinkMain.txttoadd = value.CostCentreName & " (" & result.AccRecInvoiceNo & ") Department Account Number is empty"
-                            common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3)
+                            common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result)
                             ContainsError = True
                             errDesc = errDesc & AccountingLinkMain.txttoadd & vbNewLine
                         End If
@@ -268,7 +268,7 @@ Partial Public Class Search_Data
                         ' and "GSTX" is rejected.
                         If AccountingLinkMain.QBHostInfo.CountryMode <> "US" And value.TaxCode.Length >= 4 Then
                             AccountingLinkMain.txttoadd = value.CostCentreName & " (" & result.AccRecInvoiceNo & ") Tax Code (" & value.TaxCode & ") is too long.  QuickBooks only accepts 3 character Tax Codes"
-                            common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3)
+                            common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result)
                             ContainsError = True
                             errDesc = errDesc & AccountingLinkMain.txttoadd & vbNewLine
                         End If
@@ -393,7 +393,7 @@ Partial Public Class Search_Data
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(2).ReadOnly = True
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(3).ReadOnly = False
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(1).Style.BackColor = Color.LightPink  'Error
-                        common.writeLogToTalreVo(result.AccRecInvoiceNo, "Invalid " & invoicetype, "Downloaded", 3)
+                        common.writeLogToTalreVo(result.AccRecInvoiceNo, "Invalid " & invoicetype, "Downloaded", AppLogEnum.Failed_Result)
                     Else
                         ' Zero-total documents never get a grid row or a qbXML request. In live
                         ' mode the document is flagged back in talreVo through v11Flag or v10Flag.
@@ -558,7 +558,7 @@ Partial Public Class Search_Data
                                         ' found.
                                         If common.parseError(output) Then
                                             AccountingLinkMain.txttoadd = "Dependent: Client with ID of " & result.AccRecContactID & " not found."
-                                            common.writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, 3)
+                                            common.writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result)
                                         Else
                                             datatotalcount += AccountReceivableList.Count
                                             AccountingLinkMain.xml_client_count += AccountReceivableList.Count
@@ -572,7 +572,7 @@ Partial Public Class Search_Data
 
                         ' Every invoice that passes the header checks is logged as Downloaded,
                         ' including zero-amount and line-invalid ones.
-                        common.writeLogToTalreVo(result.AccRecInvoiceNo, "Invoice", "Downloaded", 1)
+                        common.writeLogToTalreVo(result.AccRecInvoiceNo, "Invoice", "Downloaded", AppLogEnum.Success_Result)
                         update_label(True, index) 'invoices_added
                         ' DoEvents lets the form repaint and the label update between invoices.
                         Application.DoEvents()

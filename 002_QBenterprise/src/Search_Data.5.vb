@@ -63,7 +63,7 @@ Partial Public Class Search_Data
 
             ' Returning "" here keeps get_terms from caching a term that was not created.
             If QBErr.isError Then
-                common.writeLogToTalreVo("", "Error", QBErr.statusMessage, 0, "")
+                common.writeLogToTalreVo("", "Error", QBErr.statusMessage, AppLogEnum.Error_Result, "")
                 Return ""
             Else
                 Dim txmlDoc As New XmlDocument
@@ -126,7 +126,7 @@ Partial Public Class Search_Data
             End If
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error Getting Customer Category: " & ex.Message
-            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 3, "")
+            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
             Return False
         End Try
 
@@ -443,7 +443,7 @@ Partial Public Class Search_Data
             End If
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error Gettings Terms List from QuickBooks " & ex.Message
-            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 3, "")
+            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
             Return False
         End Try
         ' When adding fails, addtermtoQB returns "", and the caller gets the due-on-receipt name

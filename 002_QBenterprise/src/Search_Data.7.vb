@@ -95,7 +95,7 @@ Partial Public Class Search_Data
                     AccountingLinkMain.dgv_view_data.Rows.Add("Invalid " & invoiceType, "Invalid " & invoiceType & " - No Items Found - will not be transfered to MYOB and will be marked as exported in talreVo.", True, True, invResult.AccPayInvoiceNo, supplierInvoiceNameValues)
                     AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(2).ReadOnly = True
                     AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(3).ReadOnly = True
-                    common.writeLogToTalreVo(invResult.AccPayInvoiceNo, "Invalid " & invoiceType, "Downloaded", 1, "")
+                    common.writeLogToTalreVo(invResult.AccPayInvoiceNo, "Invalid " & invoiceType, "Downloaded", AppLogEnum.Success_Result, "")
                 Else
                     Dim warningexists As Boolean = False
                     Dim warningText As String = ""
@@ -119,13 +119,13 @@ Partial Public Class Search_Data
                     If AccountingLinkMain.talreVoVersion.Country = "United Kingdom" And invResult.hasCIS Then
                         If invResult.CISAccount = "" Then
                             AccountingLinkMain.txttoadd = invoiceType & " (" & invResult.AccPayInvoiceNo & ") CIS Amount exists, but no CIS account number has been specified in talreVo"
-                            common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                            common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                             warningexists = True
                             warningText &= AccountingLinkMain.txttoadd & vbCrLf
                         End If
                         If invResult.CISDate = "" Then
                             AccountingLinkMain.txttoadd = invoiceType & " (" & invResult.AccPayInvoiceNo & ") CIS Amount exists, but no CIS Date has been specified in talreVo"
-                            common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                            common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                             warningexists = True
                             warningText &= AccountingLinkMain.txttoadd & vbCrLf
                         End If
@@ -133,7 +133,7 @@ Partial Public Class Search_Data
 
                     If invResult.AccPayInvoiceNo = "" Then
                         AccountingLinkMain.txttoadd = invoiceType & " (" & invResult.AccPayInvoiceNo & ") Accounts Payable Invoice Number is empty"
-                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                         warningexists = True
                         warningText &= AccountingLinkMain.txttoadd & vbCrLf
                     End If
@@ -141,37 +141,37 @@ Partial Public Class Search_Data
                     ' A receipt number of 0 counts as missing.
                     If invResult.AccPayReceiptNo = 0 Then
                         AccountingLinkMain.txttoadd = invoiceType & " (" & invResult.AccPayInvoiceNo & ") Accounts Payable Receipt Number is empty"
-                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                         warningexists = True
                         warningText &= AccountingLinkMain.txttoadd & vbCrLf
                     End If
                     If invResult.DateIssued = "" Then
                         AccountingLinkMain.txttoadd = invoiceType & " (" & invResult.AccPayInvoiceNo & ") Date Issued is emtpy"
-                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                         warningexists = True
                         warningText &= AccountingLinkMain.txttoadd & vbCrLf
                     End If
                     If invResult.Type = "" Then
                         AccountingLinkMain.txttoadd = "(" & invResult.AccPayInvoiceNo & ") Receipt Type is empty"
-                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                         warningexists = True
                         warningText &= AccountingLinkMain.txttoadd & vbCrLf
                     End If
                     If invResult.OrderNo = 0 Then
                         AccountingLinkMain.txttoadd = "(" & invResult.AccPayInvoiceNo & ") Order Number is empty"
-                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                         warningexists = True
                         warningText &= AccountingLinkMain.txttoadd & vbCrLf
                     End If
                     If invResult.PaymentTerm = "" Then
                         AccountingLinkMain.txttoadd = "(" & invResult.AccPayInvoiceNo & ") Payment Term is empty"
-                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                         warningexists = True
                         warningText &= AccountingLinkMain.txttoadd & vbCrLf
                     End If
                     If invResult.PaymentTermType = "" Then
                         AccountingLinkMain.txttoadd = "(" & invResult.AccPayInvoiceNo & ") Payment Term Type is empty"
-                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                         warningexists = True
                         warningText &= AccountingLinkMain.txttoadd & vbCrLf
                     End If
@@ -184,7 +184,7 @@ Partial Public Class Search_Data
                         If Not String.IsNullOrEmpty(invResult.Category) Then 'Category will only be non-empty if Department tracking is selected inside talreVo.
                             If invResult.Category.Length > 15 Then
                                 AccountingLinkMain.txttoadd = invoiceType & " (" & invResult.AccPayInvoiceNo & ") Category [Cost Centre] '" & invResult.Category & "' name is greater than 15 characters.  Must be 15 characters or less."
-                                common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                                common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                                 warningexists = True
                                 warningText &= AccountingLinkMain.txttoadd & vbCrLf
                             ElseIf Not MYOBCategories.Contains(invResult.Category) Then
@@ -192,7 +192,7 @@ Partial Public Class Search_Data
                                     MYOBCategories.Add(invResult.Category)
                                 Else
                                     AccountingLinkMain.txttoadd = invoiceType & " (" & invResult.AccPayInvoiceNo & ") Category [Cost Centre] '" & invResult.Category & "' not found in MYOB"
-                                    common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                                    common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                                     warningexists = True
                                     warningText &= AccountingLinkMain.txttoadd & vbCrLf
                                 End If
@@ -209,7 +209,7 @@ Partial Public Class Search_Data
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(2).ReadOnly = True
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(3).ReadOnly = False
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(1).Style.BackColor = Color.LightPink
-                        common.writeLogToTalreVo(invResult.AccPayInvoiceNo, "Invalid " & invoiceType, "Downloaded", 3, "")
+                        common.writeLogToTalreVo(invResult.AccPayInvoiceNo, "Invalid " & invoiceType, "Downloaded", AppLogEnum.Failed_Result, "")
                     Else
                         'talreVo allows changes to the Freight/RestockingFee since this is a COST and not a PRICE, we have to change the values here before creating the item.
                         invResult.MailAddress = invResult.MailAddress.Replace(vbCrLf, " ")
@@ -393,19 +393,19 @@ Partial Public Class Search_Data
                             If resDepartment.TaxCode = "-1" Then resDepartment.TaxCode = ""
                             If resDepartment.AccountNo = "" Then
                                 AccountingLinkMain.txttoadd = resDepartment.Name & " (" & invResult.AccPayInvoiceNo & ") Department Account Number is empty"
-                                common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                                common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                                 warningexists = True
                                 warningText &= AccountingLinkMain.txttoadd & vbCrLf
                             End If
                             If resDepartment.AmountIncTax = "" Then
                                 AccountingLinkMain.txttoadd = resDepartment.Name & " (" & invResult.AccPayInvoiceNo & ") Department Amount Inc Tax is empty"
-                                common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                                common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                                 warningexists = True
                                 warningText &= AccountingLinkMain.txttoadd & vbCrLf
                             End If
                             If resDepartment.AmountExTax = "" Then
                                 AccountingLinkMain.txttoadd = resDepartment.Name & " (" & invResult.AccPayInvoiceNo & ") Department Amount Ex Tax is empty"
-                                common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                                common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                                 warningexists = True
                                 warningText &= AccountingLinkMain.txttoadd & vbCrLf
                             End If
@@ -486,7 +486,7 @@ Partial Public Class Search_Data
                         If AccountingLinkMain.talreVoVersion.Country = "United Kingdom" And invResult.hasCIS Then
                             If AccountingLinkMain.QBHostInfo.ItemCIS.Name = "" Then
                                 AccountingLinkMain.txttoadd = invoiceType & " (" & invResult.AccPayInvoiceNo & ") CIS Item has not being setup"
-                                common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                                common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                                 warningexists = True
                                 warningText &= AccountingLinkMain.txttoadd & vbCrLf
                             End If
@@ -501,7 +501,7 @@ Partial Public Class Search_Data
                             AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(2).ReadOnly = True
                             AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(3).ReadOnly = False
                             AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(1).Style.BackColor = Color.LightPink
-                            common.writeLogToTalreVo(invResult.AccPayInvoiceNo, "Invalid " & invoiceType, "Downloaded", 3, "")
+                            common.writeLogToTalreVo(invResult.AccPayInvoiceNo, "Invalid " & invoiceType, "Downloaded", AppLogEnum.Failed_Result, "")
                         Else
 
                             If AccountingLinkMain.talreVoVersion.Country = "United Kingdom" And invResult.hasCIS Then
@@ -715,7 +715,7 @@ Partial Public Class Search_Data
                                             If common.parseError(contactDependentData, False) Then
                                                 'Something has gone wrong, we could not load the Supplier data from talreVo.
                                                 AccountingLinkMain.txttoadd = "Dependent: " & invResult.Type & " with ID of " & invResult.AccPayContactID & " not found."
-                                                common.writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, 3, "")
+                                                common.writeLogToTalreVo("", "Warning", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                                             Else
                                                 'Now remove Supplier if Contactors are loaded and vice versa.
                                                 Dim counter2 As Integer = 0
@@ -768,11 +768,11 @@ Partial Public Class Search_Data
                             ' Reached for both a zero-total invoice and a listed bill, never for
                             ' an invalid row. Both are logged as downloaded and advance the
                             ' progress label.
-                            common.writeLogToTalreVo(invResult.AccPayInvoiceNo, invoiceType, "Downloaded", 1, "")
+                            common.writeLogToTalreVo(invResult.AccPayInvoiceNo, invoiceType, "Downloaded", AppLogEnum.Success_Result, "")
                             update_label(True, counter)
                             ' All warnings gathered for this invoice go to talreVo as one log
                             ' entry.
-                            If talreVoWarningMessage <> "" Then common.writeLogToTalreVo("", invoiceType, talreVoWarningMessage.TrimEnd({CChar(vbCr)}), 3, "")
+                            If talreVoWarningMessage <> "" Then common.writeLogToTalreVo("", invoiceType, talreVoWarningMessage.TrimEnd({CChar(vbCr)}), AppLogEnum.Failed_Result, "")
                         End If
                     End If
                 End If

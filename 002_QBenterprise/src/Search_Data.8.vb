@@ -32,31 +32,31 @@ Partial Public Class Search_Data
                     ' fields at once, one per line.
                     If item.JournalNoString = "" Then
                         AccountingLinkMain.txttoadd = "Inventory Journal (" & item.JournalNoString & ") Journal Number is empty"
-                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                         hasValidationError = True
                         validationErrors &= AccountingLinkMain.txttoadd & vbCrLf
                     End If
                     If item.DateIssued = "" Then
                         AccountingLinkMain.txttoadd = "Inventory Journal (" & item.JournalNoString & ") Date Issued is empty"
-                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                         hasValidationError = True
                         validationErrors &= AccountingLinkMain.txttoadd & vbCrLf
                     End If
                     If item.InventoryAccountNo = "" Then
                         AccountingLinkMain.txttoadd = "Inventory Journal (" & item.JournalNoString & ") Inventory Account Number is empty"
-                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                         hasValidationError = True
                         validationErrors &= AccountingLinkMain.txttoadd & vbCrLf
                     End If
                     If item.AccountNo = "" Then
                         AccountingLinkMain.txttoadd = "Inventory Journal (" & item.JournalNoString & ") Cost of Goods Sold Account Number is empty"
-                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                         hasValidationError = True
                         validationErrors &= AccountingLinkMain.txttoadd & vbCrLf
                     End If
                     If item.Amount = "" Then
                         AccountingLinkMain.txttoadd = "Inventory Journal (" & item.JournalNoString & ") Amount is empty"
-                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, 3, "")
+                        common.writeLogToTalreVo("", "Validation Error", AccountingLinkMain.txttoadd, AppLogEnum.Failed_Result, "")
                         hasValidationError = True
                         validationErrors &= AccountingLinkMain.txttoadd & vbCrLf
                     End If
@@ -69,7 +69,7 @@ Partial Public Class Search_Data
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(2).ReadOnly = True
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(3).ReadOnly = True
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(1).Style.BackColor = Color.LightPink
-                        common.writeLogToTalreVo(item.JournalNoString, "Invalid Inventory Journal", "Downloaded", 3, "")
+                        common.writeLogToTalreVo(item.JournalNoString, "Invalid Inventory Journal", "Downloaded", AppLogEnum.Failed_Result, "")
                     Else
                         ' Line breaks become spaces before decoding, so the memo stays on one
                         ' line. The 255 cap below counts decoded characters.
@@ -134,7 +134,7 @@ Partial Public Class Search_Data
                         AccountingLinkMain.dgv_view_data.Rows.Add("Inventory", common.decodeXML(item.JournalNoString, False) & " " & item.DateIssued & " " & item.Description, True, False, item.JournalNoString, thisNVC, "J", invJournal, item)
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(2).ReadOnly = True
                         AccountingLinkMain.dgv_view_data.Rows(AccountingLinkMain.dgv_view_data.Rows.Count - 1).Cells(3).ReadOnly = True
-                        common.writeLogToTalreVo(item.JournalNoString, "Inventory Journal", "Downloaded", 1, "")
+                        common.writeLogToTalreVo(item.JournalNoString, "Inventory Journal", "Downloaded", AppLogEnum.Success_Result, "")
                         update_label(True, position)
                         ' Lets the form repaint the progress label between records in this long
                         ' loop.
@@ -145,7 +145,7 @@ Partial Public Class Search_Data
         Catch ex As Exception
             ' One exception stops the rest of the list. Rows already added to the grid stay there.
             AccountingLinkMain.txttoadd = "Error processing Inventory Journals: " & ex.Message
-            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
         End Try
     End Sub
 
@@ -236,7 +236,7 @@ Partial Public Class Search_Data
             process_client_v11(clientNodesList)
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error Processing Clients: " & ex.Message
-            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
 
         End Try
 
@@ -278,7 +278,7 @@ Partial Public Class Search_Data
             process_suppliers_v11(supplierNodesList)
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error Processing Suppliers: " & ex.Message
-            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
 
         End Try
 
@@ -319,7 +319,7 @@ Partial Public Class Search_Data
             process_suppliers_v11(contractorNodesList)
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error Processing Contractors: " & ex.Message
-            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
 
         End Try
 
@@ -360,7 +360,7 @@ Partial Public Class Search_Data
             process_employees_v11(employeeNodesList)
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error Processing Employees: " & ex.Message
-            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
 
         End Try
 
@@ -416,7 +416,7 @@ Partial Public Class Search_Data
             process_client_invoices_v11(invoiceNodesList)
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error Processing Client Invoices: " & ex.Message
-            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
 
         End Try
 
@@ -485,7 +485,7 @@ Partial Public Class Search_Data
             process_payments_v11(paymentNodesList)
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error Processing Invoice Payments: " & ex.Message
-            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
 
         End Try
 

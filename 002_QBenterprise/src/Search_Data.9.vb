@@ -78,7 +78,7 @@ Partial Public Class Search_Data
 
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error Processing Supplier Invoices: " & ex.Message
-            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
         End Try
 
     End Sub
@@ -135,7 +135,7 @@ Partial Public Class Search_Data
 
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error Processing Supplier Invoices: " & ex.Message
-            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
         End Try
 
     End Sub
@@ -173,7 +173,7 @@ Partial Public Class Search_Data
                     Dim jsonText As String = nodError.OuterXml.Replace("<Error>", "<ErrorResult>").Replace("</Error>", "</ErrorResult>")
                     thiserror = CType(xs.Deserialize(New StringReader(jsonText)), ErrorResult)
                     thiserror.json = jsonText
-                    common.writeLogToTalreVo("", "Error", thiserror.ErrorType & " :: " & thiserror.Message, 3, "")
+                    common.writeLogToTalreVo("", "Error", thiserror.ErrorType & " :: " & thiserror.Message, AppLogEnum.Failed_Result, "")
                 Next
                 Exit Sub
             Else
@@ -195,7 +195,7 @@ Partial Public Class Search_Data
 
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error Processing Inventory Journals: " & ex.Message
-            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
         End Try
 
     End Sub

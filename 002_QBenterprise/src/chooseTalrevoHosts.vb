@@ -389,7 +389,7 @@ Public Class chooseTalrevoHosts
                         errorCounter += 1
                     Loop
                     AccountingLinkMain.txttoadd = "Host Connection Test Failed: " & errMessage
-                    common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                    common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
                     MsgBox(AccountingLinkMain.txttoadd, , "Error Testing Connection")
                 Else
                     theNodeList = responseDoc.GetElementsByTagName("Companies")
@@ -427,11 +427,11 @@ Public Class chooseTalrevoHosts
             If ex.Message.IndexOf("Root element is missing") >= 0 Then
                 AccountingLinkMain.txttoadd = "Error Testing talreVo Host '" & newHost & "': " & ex.Message & " - The most likely reason for this error is that the Host entered [" & newHost & "] is not valid."
                 MsgBox("Error Testing talreVo Host '" & newHost & "': " & ex.Message & " - The most likely reason for this error is that the Host entered [" & newHost & "] is not valid.", , "Error Testing Connection")
-                common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             Else
                 AccountingLinkMain.txttoadd = "Error Testing talreVo Host '" & newHost & "': " & ex.Message
                 MsgBox("Error Testing talreVo Host '" & newHost & "': " & ex.Message, , "Error Testing Connection")
-                common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                common.writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             End If
 
             Return False

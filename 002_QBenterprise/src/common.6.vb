@@ -74,7 +74,7 @@ Partial Public Class Common
 
             ' The error is logged, not rethrown, so the caller cannot tell that processing failed.
             AccountingLinkMain.txttoadd = "Error Processing XML: " & ex.Message
-            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
 
         End Try
 
@@ -146,7 +146,7 @@ Partial Public Class Common
                         ' can be told apart.
                         AccountingLinkMain.txttoadd &= " (talreVo Error Code: " & series.faultCode & ") : " & series.faultString & " | Host: " & AccountingLinkMain.txt_talrevo_server.Text
 
-                        writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+                        writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
 
                     End If
 
@@ -262,9 +262,9 @@ Partial Public Class Common
                     ' A count of zero is logged as undetermined, yet it still returns "no" below,
                     ' not "unknown".
                     If totalnumberofcustomers > 0 Then
-                        writeLogToTalreVo("", "Info", "Total Clients Found in talreVo: " & totalnumberofcustomers, 0, "")
+                        writeLogToTalreVo("", "Info", "Total Clients Found in talreVo: " & totalnumberofcustomers, AppLogEnum.Error_Result, "")
                     Else
-                        writeLogToTalreVo("", "Info", "Unable to determine how many Clients in talreVo", 0, "")
+                        writeLogToTalreVo("", "Info", "Unable to determine how many Clients in talreVo", AppLogEnum.Error_Result, "")
                     End If
 
                     If totalnumberofcustomers > 0 Then
@@ -324,7 +324,7 @@ Partial Public Class Common
 
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error checking if Clients Exist in talreVo: " & ex.Message
-            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             Return "unknown"
         End Try
 
@@ -365,9 +365,9 @@ Partial Public Class Common
                     End If
 
                     If totalnumberofsuppliers > 0 Then
-                        writeLogToTalreVo("", "Info", "Total Suppliers Found in talreVo: " & totalnumberofsuppliers, 0, "")
+                        writeLogToTalreVo("", "Info", "Total Suppliers Found in talreVo: " & totalnumberofsuppliers, AppLogEnum.Error_Result, "")
                     Else
-                        writeLogToTalreVo("", "Info", "Unable to determine how many Suppliers in talreVo", 0, "")
+                        writeLogToTalreVo("", "Info", "Unable to determine how many Suppliers in talreVo", AppLogEnum.Error_Result, "")
                     End If
 
                     If totalnumberofsuppliers > 0 Then
@@ -423,7 +423,7 @@ Partial Public Class Common
 
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error checking if Suppliers Exist in talreVo: " & ex.Message
-            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             Return "unknown"
         End Try
 
@@ -466,9 +466,9 @@ Partial Public Class Common
                     End If
 
                     If totalnumberofemployees > 0 Then
-                        writeLogToTalreVo("", "Info", "Total Employees Found in talreVo: " & totalnumberofemployees, 0, "")
+                        writeLogToTalreVo("", "Info", "Total Employees Found in talreVo: " & totalnumberofemployees, AppLogEnum.Error_Result, "")
                     Else
-                        writeLogToTalreVo("", "Info", "Unable to determine how many Employees in talreVo", 0, "")
+                        writeLogToTalreVo("", "Info", "Unable to determine how many Employees in talreVo", AppLogEnum.Error_Result, "")
                     End If
 
                     ' The threshold is higher than the logging check above. For example, a count
@@ -533,7 +533,7 @@ Partial Public Class Common
 
         Catch ex As Exception
             AccountingLinkMain.txttoadd = "Error checking if Employees Exist in talreVo: " & ex.Message
-            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, 0, "")
+            writeLogToTalreVo("", "Error", AccountingLinkMain.txttoadd, AppLogEnum.Error_Result, "")
             Return "unknown"
         End Try
 
