@@ -2,5 +2,5 @@
 # README command (c): run the library's example.
 set -e
 cd "$(dirname "$0")/.."
-dotnet build 001_AccountingLinkCommon/example
-mono 001_AccountingLinkCommon/example/bin/Debug/net48/AccountingLinkCommon.Example.exe "$@"
+dotnet build AccountingLinkCommon/example
+mono AccountingLinkCommon/example/bin/Debug/net48/AccountingLinkCommon.Example.exe "$@"

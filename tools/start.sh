@@ -4,7 +4,7 @@ set -e
 cd "$(dirname "$0")/.."
 bash tools/printer.sh
 bash tools/server.sh
-dotnet build 002_QBenterprise/src
+dotnet build QBenterprise/src
 company="${XDG_CONFIG_HOME:-$HOME/.config}/QuickBooks/company.xml"
 if [ ! -f "$company" ]; then
     mkdir -p "$(dirname "$company")"
@@ -12,7 +12,7 @@ if [ ! -f "$company" ]; then
 fi
 bash tools/helppages.sh .run/pages
 export MONO_IOMAP=all LANG=en_US.UTF-8 PATH="$PWD/stubs/notepad:$PWD/.run/pages:$PATH"
-cd 002_QBenterprise/src/bin/Debug/net48
+cd QBenterprise/src/bin/Debug/net48
 if [ -n "$DISPLAY" ]; then
     exec mono QBenterprise.exe
 else

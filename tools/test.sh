@@ -23,6 +23,6 @@ mkdir -p "$work/config/QuickBooks" "$work/Desktop"
 cp stubs/QBXMLRP2/sampleCompany.xml "$work/config/QuickBooks/company.xml"
 bash tools/helppages.sh "$work/pages"
 export XDG_CONFIG_HOME="$work/config" XDG_DESKTOP_DIR="$work/Desktop" TEST_OPENED="$work/opened.txt"
-export MONO_IOMAP=all LANG=en_US.UTF-8 PATH="$PWD/002_QBenterprise/tests/fakes:$work/pages:$PATH"
+export MONO_IOMAP=all LANG=en_US.UTF-8 PATH="$PWD/QBenterprise/tests/fakes:$work/pages:$PATH"
 unset DISPLAY
 xvfb-run -a dotnet test QBenterprise.sln --no-build
