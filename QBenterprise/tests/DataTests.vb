@@ -12,9 +12,10 @@ Partial Public Class ProgramTests
             Assert.NotEmpty(loaded)
             Assert.Contains(loaded, Function(x) x.Contains(request.Value))
         Next
-        Assert.Contains("<RefNumber>1001</RefNumber>", TheProgram.Run(Function() Xml(Rows().First(Function(r) CStr(r.Cells(4).Value) = "1001"))))
+        Dim invoice1001 As String = TheProgram.Run(Function() Xml(Rows().First(Function(r) CStr(r.Cells(4).Value) = "1001")))
+        Assert.Contains("<RefNumber>1001</RefNumber>", invoice1001)
         ' A CRLF in talreVo's address is one line break.
-        Assert.Contains("<Addr2>Level 2</Addr2><Addr3>45 George Street</Addr3>", TheProgram.Run(Function() Xml(Rows().First(Function(r) CStr(r.Cells(4).Value) = "1001"))))
+        Assert.Contains("<Addr2>Level 2</Addr2><Addr3>45 George Street</Addr3>", invoice1001)
         ' Payment 2005 is refused for its finance fee; the next payment totals its own invoices only.
         Assert.Equal("200", TheProgram.Run(Function() DirectCast(RowsOf("Payment").First(Function(r) CStr(r.Cells(4).Value) = "2006").Cells(5).Value, Specialized.NameValueCollection)("PaymentTotal")))
         Assert.Contains("<CreditMemoAdd>", TheProgram.Run(Function() Xml(Rows().First(Function(r) CStr(r.Cells(4).Value) = "1003"))))
