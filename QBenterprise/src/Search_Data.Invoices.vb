@@ -214,14 +214,14 @@ Partial Public Class Search_Data
                     myobinvoice.ShipAddress.Addr1 = If(ignoreLine1, common.correctXML(result.AccRecContactName), siteaddress_NVC("Address1"))
                     myobinvoice.ShipAddress.Addr2 = If(ignoreLine1, siteaddress_NVC("Address1"), siteaddress_NVC("Address2"))
                     myobinvoice.ShipAddress.Addr3 = If(ignoreLine1, siteaddress_NVC("Address2"), siteaddress_NVC("Address3"))
-                    myobinvoice.ShipAddress.City = common.correctXML(result.MailSuburb)
+                    myobinvoice.ShipAddress.City = common.correctXML(result.HomeSuburb)
                     If AccountingLinkMain.QBHostInfo.SupportedQBXMLVersion > 3 Then
-                        myobinvoice.ShipAddress.State = common.correctXML(result.MailState)
+                        myobinvoice.ShipAddress.State = common.correctXML(result.HomeState)
                     Else
-                        myobinvoice.ShipAddress.County = common.correctXML(result.MailState)
+                        myobinvoice.ShipAddress.County = common.correctXML(result.HomeState)
                     End If
-                    myobinvoice.ShipAddress.PostalCode = common.correctXML(result.MailPostcode)
-                    myobinvoice.ShipAddress.Country = common.correctXML(result.MailCountry)
+                    myobinvoice.ShipAddress.PostalCode = common.correctXML(result.HomePostcode)
+                    myobinvoice.ShipAddress.Country = common.correctXML(result.HomeCountry)
 
                     If AccountingLinkMain.V11 = True Then
                         ' In V11, a comma in JobNo means several jobs. The order number is then

@@ -16,6 +16,9 @@ Partial Public Class ProgramTests
         Assert.Contains("<RefNumber>1001</RefNumber>", invoice1001)
         ' A CRLF in talreVo's address is one line break.
         Assert.Contains("<Addr2>Level 2</Addr2><Addr3>45 George Street</Addr3>", invoice1001)
+        ' The ship-to address is the site's, with the site's suburb and postcode.
+        Assert.Contains("<Addr3>12 Harbour Road</Addr3><City>Parramatta</City>", invoice1001)
+        Assert.Contains("<PostalCode>2150</PostalCode>", invoice1001)
         ' Payment 2005 is refused for its finance fee; the next payment totals its own invoices only.
         Assert.Equal("200", TheProgram.Run(Function() DirectCast(RowsOf("Payment").First(Function(r) CStr(r.Cells(4).Value) = "2006").Cells(5).Value, Specialized.NameValueCollection)("PaymentTotal")))
         Assert.Contains("<CreditMemoAdd>", TheProgram.Run(Function() Xml(Rows().First(Function(r) CStr(r.Cells(4).Value) = "1003"))))
