@@ -13,8 +13,8 @@ Partial Public Class Search_Data
     ''' <summary>
     ''' type must be "datedriven" or "standard". Date-driven uses days for both DayOfMonthDue and
     ''' DueNextMonthDays; days "15" gives "15 EOM" due on the 15th. Standard gives "Net " &amp;
-    ''' days. Returns the new name on success and "" when QuickBooks reports an error for the add
-    ''' or a negative statusCode.
+    ''' days. Returns the new name on success and "" when QuickBooks reports an error for the add,
+    ''' a negative statusCode, or the request or its reply fails.
     ''' </summary>
     Function addtermtoQB(ByVal type As String, ByVal days As String)
         Dim QBTermsxmlRs As String = ""
@@ -80,8 +80,8 @@ Partial Public Class Search_Data
                     strStatusCode = node.GetNamedItem("statusCode").Value
                     strStatusSeverity = node.GetNamedItem("statusSeverity").Value
                     strStatusMessage = node.GetNamedItem("statusMessage").Value
-                    ' The first reply node decides the result. If there is none, or after the
-                    ' message box in the catch, execution reaches the final Return name.
+                    ' The first reply node decides the result. If there is none, execution
+                    ' reaches the final Return name.
                     If Convert.ToInt32(strStatusCode) >= 0 Then
                         Return name
                     Else
@@ -93,6 +93,7 @@ Partial Public Class Search_Data
             End If
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly)
+            Return ""
         End Try
         Return name
     End Function

@@ -71,6 +71,12 @@ Partial Public Class ProgramTests
         TheProgram.Run(Sub() Window.getQBReply(Common.generateQBXML(New QBXMLTerms With {.Name = "Net 21"}, "StandardTermsAdd")))
         Assert.Equal("Due on receipt", TheProgram.Run(Function() CStr(CallPrivate(Forms.Search_Data, "get_terms", "21", "2"))))
         Assert.DoesNotContain("Net 21|21", TheProgram.Run(Function() Window.QBTerms_standard))
+        ' Nor is one that could not be added because QuickBooks could not be reached.
+        Dim dataFile As String = TheProgram.Run(Function() Window.txt_location_of_data_file.Text)
+        TheProgram.Run(Sub() Window.txt_location_of_data_file.Text = "/nonexistent/company.qbw")
+        Assert.Equal("Due on receipt", TheProgram.Run(Function() CStr(CallPrivate(Forms.Search_Data, "get_terms", "22", "2"))))
+        TheProgram.Run(Sub() Window.txt_location_of_data_file.Text = dataFile)
+        Assert.DoesNotContain("Net 22|22", TheProgram.Run(Function() Window.QBTerms_standard))
     End Sub
 
     <Fact>
