@@ -334,7 +334,7 @@ namespace AccountingLinkCommon
             {
                 var settings = new JsonSerializerSettings();
                 settings.NullValueHandling = NullValueHandling.Ignore;
-                pp = JsonConvert.DeserializeObject<ErrorResult>(results["error"].ToString(), settings);
+                pp = JsonConvert.DeserializeObject<ErrorResult>(results["error"]?.ToString() ?? "", settings);
             }
 
             if (pp is object)

@@ -14,6 +14,7 @@ public class CommonTests
         var ok = (NameValueCollection)common.parseError("{\"result\":[{\"CompanyID\":0}],\"error\":null}");
         Assert.Equal("", ok["Error"]);
         Assert.Equal("", ok["Test"]);
+        Assert.Equal("", ((NameValueCollection)common.parseError("{\"result\":true}"))["Error"]);
     }
 
     [Fact]

@@ -115,7 +115,7 @@ Partial Public Class Common
 
         ' NullValueHandling.Ignore leaves a field at its class default when the JSON value is
         ' null. A null faultString therefore stays "" rather than Nothing.
-        Dim errorObject As ErrorResult = JsonConvert.DeserializeObject(Of ErrorResult)(responseObj.Item("error").ToString, jsonsettings)
+        Dim errorObject As ErrorResult = JsonConvert.DeserializeObject(Of ErrorResult)(If(responseObj.Item("error")?.ToString, ""), jsonsettings)
 
         'Check if the "error" collection contains an error result object
         If Not errorObject Is Nothing Then

@@ -141,6 +141,22 @@ Partial Public Class ProgramTests
         Assert.Equal("0", flag("Flagged"))
         Assert.Equal("Invoice: 999999 NOT Flagged in talreVo", flag("Warning"))
         Assert.Contains("(talreVo Error Code: 5)", TheProgram.Run(Function() Window.txt_history.Text))
+        ' A reply without an error member is no error.
+        Assert.False(TheProgram.Run(Function() CBool(Program.parseError("{""result"":true}"))))
+        ' An employee the server refuses to insert (here into a company it does not have) is not
+        ' counted as imported.
+        Dim imported As Integer = 0
+        TheProgram.Run(Sub()
+                           Dim companyId As String = Window.company_ID
+                           Window.company_ID = "999"
+                           Try
+                               Window.doEmployeeImportIntosimPRO(New Global.QBenterprise.EmployeeResult With {.EmployeeName = "Alice Nguyen"}, "https://" & Window.talreVoConnectionInfo.host & "/api/?input=json", imported)
+                           Catch ex As ApplicationException
+                           Finally
+                               Window.company_ID = companyId
+                           End Try
+                       End Sub)
+        Assert.Equal(0, imported)
     End Sub
 
     <Fact>
