@@ -8,6 +8,9 @@ using System.Windows.Forms;
 using AccountingLinkCommon;
 using Xunit;
 
+// Under load, Mono now and then crashed when the two test classes ran at once.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 // Against the talreVo stand-in that the README's test command starts on https://localhost.
 public class ServerTests
 {

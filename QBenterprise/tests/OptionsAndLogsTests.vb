@@ -44,11 +44,14 @@ Partial Public Class ProgramTests
         TheProgram.OnDialog = Nothing
         Assert.Contains("QuickBooks Accounting Link Started", TheProgram.Run(Function() Window.txt_history.Text))
         Dim pages As Integer = 0
+        ' The preview stays open until it has drawn its pages.
+        TheProgram.OnDialog = Function(f As Form) TypeOf f Is PrintPreviewDialog AndAlso pages = 0
         TheProgram.Run(Sub()
                            AddHandler Window.PrintDocument1.PrintPage, Sub() pages += 1
                            Window.txt_history.AppendText(String.Join(vbCrLf, Enumerable.Range(1, 150).Select(Function(n) "line " & n)))
                            Window.btn_printPreview.PerformClick()
                        End Sub)
+        TheProgram.OnDialog = Nothing
         Assert.True(pages > 1, String.Join(" | ", TheProgram.Messages))
         Assert.Equal("", TheProgram.Run(Function() Window.StringToPrint))
         ' Print Logs after the preview still sends a job to the printer.
