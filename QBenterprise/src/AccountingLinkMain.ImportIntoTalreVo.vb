@@ -170,9 +170,9 @@ Partial Public Class AccountingLinkMain
 
                 End If
 
-                'We need to parse the response for the job ID.
                 'An error reply is thrown, for the caller to report as a failed employee.
                 If common.parseError(responseFromServer) Then Throw New ApplicationException(txttoadd)
+                'We need to parse the response for the job ID.
                 Dim valueOfResult = JObject.Parse(responseFromServer)("result")
 
                 'This should be the employee ID.
